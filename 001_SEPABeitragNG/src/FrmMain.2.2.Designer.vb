@@ -1,0 +1,4 @@
+Partial Class FrmMain
+    Inherits DevExpress.XtraBars.Ribbon.RibbonForm
+
+End Class

@@ -1,0 +1,255 @@
+Imports DevExpress.XtraGrid.Columns
+Imports DevExpress.XtraGrid.Views.Base
+Imports DevExpress.XtraGrid.Views.Grid
+Imports DevExpress.Utils
+Imports System.Data.SqlClient
+Imports DevExpress.XtraBars
+Imports DevExpress.XtraEditors
+Imports WfpDAL
+
+Partial Public Class LocalizationHelper
+  Shared _Language As String
+  Shared _StringTable As String
+  Shared ReadOnly _colMeldung As New Collection
+  Public Shared Property Language As String
+    Get
+      Return _Language
+    End Get
+    Set(value As String)
+      Select Case value
+        Case "CZ", "PL", "IT", "NL", "BA", "RS", "HR", "SI", "BG", "FR", "GB"
+          _Language = value
+        ' Any unlisted code, including "MK", falls back to "DE" and resets the string table.
+        Case Else
+          _Language = "DE"
+          StringTable = _Language
+      End Select
+    End Set
+  End Property
+  Public Shared Sub SetLanguage(LanguageSpecific As String)
+    SetLanguage(LanguageSpecific, "")
+  End Sub
+  Public Shared Sub SetLanguage(LanguageSpecific As String, culture As String)
+    _Language = LanguageSpecific
+    If culture = "" Then
+      Select Case LanguageSpecific
+        Case "DE"
+          culture = "de-DE"
+        Case "GB"
+          culture = "en-US"
+        Case "FR"
+          culture = "fr"
+        Case "BG"
+          culture = "bg-BG"
+        Case "SI"
+          culture = "sl-SI"
+        Case "HR"
+          culture = "hr-HR"
+        Case "RS"
+          culture = "sr-Cyrl-RS"
+        Case "MK"
+          culture = "mk-MK"
+        Case "BA"
+          culture = "bs-Latn-BA"
+        Case "NL"
+          culture = "nl-NL"
+        Case "IT"
+          culture = "it-IT"
+        Case "PL"
+          culture = "pl-PL"
+        Case "CZ"
+          culture = "cs-CZ"
+        Case Else
+          ' An unknown code with no explicit culture restarts as German.
+          SetLanguage("DE")
+          Return
+      End Select
+    End If
+    StringTable = LanguageSpecific
+    ' Only the current thread gets the new culture, so formats and UI language change for this
+    ' thread alone.
+    System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo(culture)
+    System.Threading.Thread.CurrentThread.CurrentUICulture = New System.Globalization.CultureInfo(culture)
+  End Sub
+  Public Shared Property StringTable As String
+    Get
+      Return _StringTable
+    End Get
+    Set(value As String)
+      ' Languages are spread over three tables; ToolTipTable uses the same grouping and must stay
+      ' in step with this one.
+      Select Case value
+        Case "NL", "IT", "PL", "CZ"
+          _StringTable = "STRINGS_II"
+        Case "BG", "SI", "HR", "RS", "BA", "MK"
+          _StringTable = "STRINGS_I"
+        Case Else
+          _StringTable = "STRINGS"
+      End Select
+    End Set
+  End Property
+  Public Shared Function MeldungText(Kod As String) As String
+    Dim strResult As String
+    ' A cached entry is keyed by language plus code, so switching language never returns text
+    ' cached for another language.
+    If Kod.ToString = "" Then Kod = "FE-GL-10"
+    ' Arguments ride in the code itself: "FE-01{abc}{def}" splits into "FE-01", "abc}" and "def}".
+    Dim part() As String = Split(Kod, "{")
+    Try
+      ' Collection.Item throws on a missing key, so a cache miss goes to the Catch branch and
+      ' loads from the database.
+      strResult = CStr(_colMeldung.Item(_Language & part(0)))
+    Catch ex As Exception
+      Dim dt As DataTable
+      dt = C_Data.Table("wfp_MELDUNGTEXT_SEL", New SqlParameter() {C_Data.ParBindNVarCh("LANGUAGE", 3, _Language), C_Data.ParBindNVarCh("NUMMER", 8, part(0))})
+      If dt.Rows.Count = 0 Then
+        strResult = part(0) & " is NOT DEFINED"
+      Else
+        strResult = dt.Rows(0)(0).ToString
+      End If
+      ' Undefined codes are cached too, so each missing code hits the database only once per
+      ' language.
+      _colMeldung.Add(strResult, _Language & part(0))
+      dt = Nothing
+    End Try
+    For iCountThrough As Integer = 1 To UBound(part)
+      ' Drops each argument's closing brace and puts it in place of {0}, {1} and so on, in the
+      ' order the arguments appear.
+      strResult = Replace(strResult, String.Format("{{{0}}}", iCountThrough - 1), Left(part(iCountThrough), Len(part(iCountThrough)) - 1))
+    Next
+    Return strResult
+  End Function
+  Public Shared Function LoadColString(TypString As Integer, Id_Strings As String) As Collection
+    LoadColString = Nothing
+    Dim doppeltID = Id_Strings.Split(",").Count - Id_Strings.Split(",").Distinct().Count
+    Dim iCount As Integer
+    Dim intCount As Integer
+    Dim colKeys As New Collection
+    Dim ArrString() As String = Id_Strings.Split(",")
+    Dim ArrNumber(0) As Integer
+
+    'doppelte ID's aus der Selektion ausschließen
+    For iCount = 0 To UBound(ArrString)
+      If IsNumeric(ArrString(iCount)) Then
+        If CDbl(ArrString(iCount)) <> 0 Then
+          ' Slot 0 starts as 0, so the first non-zero ID fills it instead of being appended.
+          If ArrNumber(0) = 0 Then
+            ArrNumber(0) = CInt(ArrString(iCount))
+          End If
+          For intCount = 0 To UBound(ArrNumber)
+            If ArrNumber(intCount) = CDbl(ArrString(iCount)) Then
+              Exit For
+            End If
+          Next
+
+          If intCount > UBound(ArrNumber) Then
+            ReDim Preserve ArrNumber(intCount)
+            ArrNumber(intCount) = CInt(ArrString(iCount))
+          End If
+        End If
+      End If
+    Next
+
+    ' Pads with zeros to a multiple of ten: 3 IDs give 10 slots, 10 IDs give 20 slots, so the last
+    ' batch may be all zeros.
+    ReDim Preserve ArrNumber(10 * ((UBound(ArrNumber) + 1) \ 10) + 9)
+
+    For iCount = 0 To UBound(ArrNumber) \ 10
+      Dim Id_lst As String = ArrNumber(10 * iCount + 0) & "," & ArrNumber(10 * iCount + 1) & "," & ArrNumber(10 * iCount + 2) & "," & ArrNumber(10 * iCount + 3) & "," & ArrNumber(10 * iCount + 4) & "," & ArrNumber(10 * iCount + 5) & "," & ArrNumber(10 * iCount + 6) & "," & ArrNumber(10 * iCount + 7) & "," & ArrNumber(10 * iCount + 8) & "," & ArrNumber(10 * iCount + 9)
+
+      Dim dt As DataTable
+      dt = C_Data.Table("wfp_LOAD_COL_STRING_SEL", New SqlParameter() {C_Data.ParBindNVarCh("LANGUAGE", 3, _Language), C_Data.ParBindInt32("TYP", TypString), C_Data.ParBindNVarCh("ID_STRINGS", 3000, Id_lst)})
+      For intCountRow As Integer = 0 To dt.Rows.Count - 1
+        For j As Integer = 0 To 9
+          ' Found IDs are zeroed, so whatever stays non-zero after the batch gets a "NOT DEFINED"
+          ' entry.
+          If Not dt.Rows(intCountRow)("ID") = ArrNumber(10 * iCount + j) Then Continue For
+          ArrNumber(10 * iCount + j) = 0
+        Next
+        colKeys.Add(dt.Rows(intCountRow).Item(1).ToString, dt.Rows(intCountRow).Item(0).ToString)
+      Next
+      For iLoopCount As Integer = 0 To 9
+        If Not ArrNumber(10 * iCount + iLoopCount) = 0 Then colKeys.Add(String.Format("ID={0} is NOT DEFINED", ArrNumber(10 * iCount + iLoopCount)), ArrNumber(10 * iCount + iLoopCount).ToString)
+      Next
+      dt = Nothing
+    Next
+    LoadColString = colKeys
+  End Function
+  ''' <summary>
+  ''' Returns False as soon as the control or any ancestor has XtraUserControl as its grandparent
+  ''' base type; otherwise it returns True at the top of the chain.
+  ''' </summary>
+  Private Shared Function ParentTypCtrl(ByRef Ctrl As Object) As Boolean
+    Dim bResult As Boolean
+    If Ctrl.Parent Is Nothing Then Return True
+    If Ctrl.GetType.BaseType.BaseType.Name = "XtraUserControl" Then Return False
+    bResult = ParentTypCtrl(Ctrl.Parent)
+    Return bResult
+  End Function
+  Public Shared Sub LoadFormStrings(ByRef fForm As Object)
+    LoadFormStrings(fForm, "")
+  End Sub
+
+  Private Shared Sub SpecialSetStrings(ctrlCol As Control.ControlCollection)
+    For Each ctrl In ctrlCol
+      ' Children are handled before the control itself, at any depth.
+      If ctrl.Controls.count <> 0 Then
+        SpecialSetStrings(ctrl.Controls)
+      End If
+      ' Matching is by exact type name, so subclasses with other names are skipped.
+      Select Case ctrl.GetType.Name
+        Case "BindingNavigator"
+          CType(ctrl, BindingNavigator).MoveFirstItem.ToolTipText = "Erster Eintrag"
+          CType(ctrl, BindingNavigator).MoveLastItem.ToolTipText = "Letzter Eintrag"
+          CType(ctrl, BindingNavigator).MoveNextItem.ToolTipText = "Nächster Eintrag"
+          CType(ctrl, BindingNavigator).MovePreviousItem.ToolTipText = "Vorheriger Eintrag"
+          CType(ctrl, BindingNavigator).PositionItem.ToolTipText = "Aktueller Eintrag"
+          CType(ctrl, BindingNavigator).CountItem.ToolTipText = "Anzahl Eintrage"
+        Case "ucHelp"
+          CType(ctrl, WfpControlLib.ucHelp).Language = _Language
+      End Select
+    Next
+  End Sub
+
+  Private Shared Function SetToolTip(dr As DataRow) As SuperToolTip
+    Return SetToolTip(dr.Item("HEADER").ToString, dr.Item("BODY").ToString, dr.Item("FOOTER").ToString)
+  End Function
+  Public Shared Function SetToolTip(strHeader As String, strBody As String, strFooter As String) As SuperToolTip
+    Dim sti As New SuperToolTip
+    Dim setup As New SuperToolTipSetupArgs
+    ' No header means an empty tooltip, whatever the body and footer hold.
+    If strHeader = "" Then Return sti
+
+    setup.Title.Text = strHeader
+    setup.Contents.Text = strBody
+    setup.ShowFooterSeparator = True
+    setup.Footer.Text = strFooter
+    If Not strFooter = "" Then
+      setup.Footer.Image = My.Resources.res_Tooltip.Weitere_Infos24x24
+    End If
+    sti.Setup(setup)
+    sti.AllowHtmlText = DefaultBoolean.True
+    Return sti
+  End Function
+  Private Shared Function ToolTipTable() As String
+    Select Case _Language
+      Case "NL", "IT", "PL", "CZ"
+        Return "CONTROLS_TOOLTIP_II"
+      Case "BG", "SI", "HR", "RS", "BA", "MK"
+        Return "CONTROLS_TOOLTIP_I"
+      Case Else
+        Return "CONTROLS_TOOLTIP"
+    End Select
+  End Function
+  Private Shared Sub defaultTooltipController_HyperlinkClick(sender As Object, e As HyperlinkClickEventArgs)
+    Dim process As New Process()
+    process.StartInfo.FileName = e.Link
+    process.StartInfo.Verb = "open"
+    process.StartInfo.WindowStyle = ProcessWindowStyle.Normal
+    ' Failures to open the link are ignored.
+    Try
+      process.Start()
+    Catch
+    End Try
+  End Sub
+End Class
