@@ -1,13 +1,13 @@
 Imports System.Data
 Imports System.Data.SqlClient
 Imports System.Threading
-Imports WfpDALCore
+Imports WfpDAL
 Imports WfpOpenXMLCore
-Imports WfpLocCore
-Imports WfpCommGlDxCore
-Imports WfpCommCore
+Imports WfpLoc
+Imports WfpCommGlDx
+Imports MelriTo
 
-Imports WfpCommCore.C_SharedData
+Imports MelriTo.C_SharedData
 
 Public Class AppMgr
 

@@ -5,11 +5,11 @@ Imports DevExpress.Drawing.Printing
 Imports SEPA_Beitrag_NG.CErrH
 Imports SEPA_Beitrag_NG.CModApp
 Imports SEPA_Beitrag_NG.CSEPA_Main
-Imports WfpCommCore.CProgramState
-Imports WfpCommCore.CProgramTools
-Imports WfpCommCore.CSystem
-Imports WfpDALCore.CSqlClientDB
-Imports WfpLocCore.CResStr
+Imports MelriTo.CProgramState
+Imports MelriTo.CProgramTools
+Imports MelriTo.CSystem
+Imports WfpDAL.CSqlClientDB
+Imports WfpLoc.CResStr
 Imports ObtaTro
 
 Public Class C_Selection
@@ -20,7 +20,7 @@ Public Class C_Selection
     ''' </summary>
     Public Shared Function ACL(ByVal table As String, ByVal ID_ACL As Integer) As String
         Dim myReturn$ = ""
-        Dim dtACL = WfpDALCore.C_Data.Table("SELECT ID_ACL_0,ID_ACL_1,ID_ACL_2,ID_ACL_3,ID_ACL_4 FROM ACL WHERE ID = " & ID_ACL)
+        Dim dtACL = WfpDAL.C_Data.Table("SELECT ID_ACL_0,ID_ACL_1,ID_ACL_2,ID_ACL_3,ID_ACL_4 FROM ACL WHERE ID = " & ID_ACL)
         If dtACL.Rows.Count = 0 Then
             ' nichts
         Else

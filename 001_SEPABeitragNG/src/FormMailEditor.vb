@@ -1,5 +1,5 @@
-Imports WfpDALCore
-Imports WfpCommCore
+Imports WfpDAL
+Imports MelriTo
 Imports DevExpress.XtraBars
 
 Public Class FormMailEditor

@@ -1,8 +1,8 @@
 Imports DevExpress.XtraGrid.Views.Grid
-Imports WfpCommCore
-Imports WfpDALCore
+Imports MelriTo
+Imports WfpDAL
 Imports CalbeTra
-Imports WfpCommGlDxCore
+Imports WfpCommGlDx
 Imports DevExpress.XtraEditors
 Imports DevExpress.XtraGrid.Views.Base
 Imports DevExpress.XtraBars

@@ -1,7 +1,7 @@
 Imports DevExpress.XtraReports.UI
-Imports WfpCommCore
-Imports WfpCommGlDxCore
-Imports WfpDALCore
+Imports MelriTo
+Imports WfpCommGlDx
+Imports WfpDAL
 ''' <summary>
 ''' Settings dialog for the SEPA fee export of the current client (ID_ACL), with a tax rate grid per
 ''' fee type.

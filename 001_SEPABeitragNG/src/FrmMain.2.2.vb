@@ -7,24 +7,24 @@ Imports DevExpress.XtraGrid.Views.Grid
 Imports System.Data.SqlClient
 Imports DevExpress.Drawing.Extensions
 Imports DevExpress.XtraBars
-Imports WfpCommCore.C_DatabaseAccess
-Imports WfpCommCore.C_Transfer
-Imports WfpDALCore.C_DatalayerTools
+Imports MelriTo.C_DatabaseAccess
+Imports MelriTo.C_Transfer
+Imports WfpDAL.C_DatalayerTools
 Imports CalbeTra.C_CommandLine
-Imports WfpCommCore
-Imports WfpCommGlDxCore.C_DxTools
-Imports WfpCommCore.C_Ribbon
-Imports WfpLocCore
+Imports MelriTo
+Imports WfpCommGlDx.C_DxTools
+Imports MelriTo.C_Ribbon
+Imports WfpLoc
 Imports DevExpress.XtraBars.Ribbon
 Imports DevExpress.XtraEditors
-Imports WfpCommCore.C_Registry
-Imports WfpCommCore.C_SharedData
+Imports MelriTo.C_Registry
+Imports MelriTo.C_SharedData
 
 Imports DevExpress.Skins
 Imports DevExpress.LookAndFeel
-Imports WfpCommGlDxCore.C_JournalGrid
-Imports WfpCommGlDxCore.C_ListContsDX
-Imports WfpCommGlDxCore.C_AccessControl
+Imports WfpCommGlDx.C_JournalGrid
+Imports WfpCommGlDx.C_ListContsDX
+Imports WfpCommGlDx.C_AccessControl
 Imports CalbeTra.C_RunTime
 
 Partial Public Class FrmMain

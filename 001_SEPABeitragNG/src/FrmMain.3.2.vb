@@ -8,10 +8,10 @@ Imports DevExpress.XtraGrid.Views.Base
 Imports DevExpress.XtraGrid.Views.Grid
 Imports CalbeTra
 Imports CalbeTra.c_mdi
-Imports WfpCommCore
-Imports WfpCommGlDxCore
-Imports WfpDALCore
-Imports WfpLocCore
+Imports MelriTo
+Imports WfpCommGlDx
+Imports WfpDAL
+Imports WfpLoc
 
 Partial Public Class FrmMain
     Inherits DevExpress.XtraBars.Ribbon.RibbonForm

@@ -1,15 +1,16 @@
 Imports DevExpress.XtraTreeList
 Imports DevExpress.XtraTreeList.Nodes
 Imports DevExpress.XtraGrid.Views.Grid
+Imports System.IO
 
-Imports WfpCommCore.C_Message
-Imports WfpCommCore.C_Registry
-Imports WfpCommCore.ucMssgBoxTyp
+Imports MelriTo.C_Message
+Imports MelriTo.C_Registry
+Imports MelriTo.ucMssgBoxTyp
 Imports CalbeTra
-Imports WfpCommGlDxCore
-Imports WfpDALCore.C_Data
-Imports WfpCommCore.C_MssgBox
-Imports WfpCommCore.C_Position
+Imports WfpCommGlDx
+Imports WfpDAL.C_Data
+Imports MelriTo.C_MssgBox
+Imports MelriTo.C_Position
 
 Imports DevExpress.Utils
 Imports DevExpress.Utils.Extensions
@@ -33,9 +34,9 @@ Imports DevExpress
 Imports DevExpress.Data
 Imports DevExpress.Data.Mask
 Imports DevExpress.XtraBars
-Imports WfpCommCore
+Imports MelriTo
 
-Imports WfpDALCore
+Imports WfpDAL
 Imports DevExpress.XtraReports.UI
 Imports Microsoft.VisualBasic.FileIO
 
@@ -258,7 +259,7 @@ Partial Public Class FrmMain
         End If
     End Function
 
-    Private Sub F_Rech_journal_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub F_Rech_journal_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         ' Saves the grid layout before the form is deregistered from the MDI host.
         SaveFormDX(Me, {gcJournal})
@@ -444,5 +445,203 @@ Partial Public Class FrmMain
 
     End Sub
 
+
+    ' Members found only in FrmMain.3.2.vb, which is left out of the build.
+#Region "Report"
+    Private Sub InitReportsList()
+        bsiRepTemplate.ItemLinks.Clear()
+
+        Dim strPath As String
+        Dim rTemplateDefault As String
+        strPath = Application.StartupPath
+        rTemplateDefault = IO.Path.Combine(Application.StartupPath, "Beitrag_Vorlage.repx")
+        Dim dirInfo As DirectoryInfo = New DirectoryInfo(strPath)
+        Dim AllFiles As FileInfo() = dirInfo.GetFiles("Beitrag_*.repx")
+        Dim bolExit As Boolean
+
+        ' The placeholder entry with an empty Tag is added only when neither the default template
+        ' nor any Beitrag_*.repx file exists.
+        If rTemplateDefault = "" OrElse Not IO.File.Exists(rTemplateDefault) Then
+            rTemplateDefault = ""
+            If AllFiles.Count = 0 Then
+                Dim item As New DevExpress.XtraBars.BarButtonItem(RibbonControl.Manager, "Def report name")
+                item.Name = "bbiR_" & item.Caption
+                item.Tag = ""
+                AddHandler item.ItemClick, AddressOf RepTemplate_Changed
+                bsiRepTemplate.AddItem(item)
+            End If
+        Else
+            'Wenn die Def.-report in dem Starup path sich befindet
+            'Dann füge es als erstes hinzu
+
+            Dim def_item As New DevExpress.XtraBars.BarButtonItem(RibbonControl.Manager, IO.Path.GetFileNameWithoutExtension(rTemplateDefault))
+            def_item.Name = "bbiR_" & def_item.Caption
+            def_item.Tag = rTemplateDefault
+            AddHandler def_item.ItemClick, AddressOf RepTemplate_Changed
+            bsiRepTemplate.AddItem(def_item)
+        End If
+
+        For Each f In AllFiles
+            ' Beitrag_Vorlage.repx also matches Beitrag_*.repx, so it is skipped here to avoid
+            ' listing it twice.
+            If rTemplateDefault <> f.FullName Then
+                Dim item As DevExpress.XtraBars.BarItem
+                item = New DevExpress.XtraBars.BarButtonItem(RibbonControl.Manager, IO.Path.GetFileNameWithoutExtension(f.FullName))
+                item.Name = "bbiR_" & item.Caption
+                item.Tag = f.FullName
+                AddHandler item.ItemClick, AddressOf RepTemplate_Changed
+                bsiRepTemplate.AddItem(item)
+            End If
+        Next
+
+        ' The default template is selected when present, otherwise the first entry in the list.
+        If rTemplateDefault <> "" Then
+            For c As Integer = 0 To bsiRepTemplate.ItemLinks.Count - 1
+                If bsiRepTemplate.ItemLinks(c).Item.Tag = rTemplateDefault Then
+                    RepTemplate_Changed(bsiRepTemplate.ItemLinks(c), Nothing)
+                    bolExit = True
+                    Exit For
+                End If
+            Next
+        End If
+
+        If Not bolExit And bsiRepTemplate.ItemLinks.Count > 0 Then
+            RepTemplate_Changed(bsiRepTemplate.ItemLinks(0), Nothing)
+        End If
+        ' With a single template the choice is already made, so the submenu is hidden.
+        bsiRepTemplate.Visibility = If(bsiRepTemplate.ItemLinks.Count > 1, BarItemVisibility.Always, BarItemVisibility.Never)
+    End Sub
+
+    Private Sub InitExportTypes()
+        Return
+    End Sub
+
+    ''' <summary>
+    ''' When called from code, e is Nothing and sender is the item link. When clicked, the item
+    ''' comes from e.
+    ''' </summary>
+    Private Sub RepTemplate_Changed(sender As Object, e As ItemClickEventArgs)
+        If e Is Nothing Then
+            bsiRepTemplate.Caption = sender.Item.Caption
+            bsiRepTemplate.Tag = sender.Item.Tag
+            bsiRepTemplate.Name = sender.Item.Name
+        Else
+            bsiRepTemplate.Caption = e.Item.Caption
+            bsiRepTemplate.Tag = e.Item.Tag
+            bsiRepTemplate.Name = e.Item.Name
+        End If
+        ' Preview and export read the template path from their Tag, so they follow this selection.
+        bbiPreview.Tag = bsiRepTemplate.Tag
+        bbiExport.Tag = bsiRepTemplate.Tag
+    End Sub
+#End Region
+
+    ''' <summary>
+    ''' True is browse mode: navigation, tree and date are enabled and gvBMD is read-only. False is
+    ''' edit mode: only save, cancel, gvBMD and the creditor fields can be used.
+    ''' </summary>
+    Private Sub EnableButtons(ByVal Value As Boolean)
+        gvBMD.OptionsBehavior.Editable = Not Value
+        bbiBearbeiten.Enabled = Value
+        bbiSpeichern.Enabled = Not Value
+        bbiAbbrechen.Enabled = Not Value
+        bbiUberleiten.Enabled = Value
+        rpgSpecialAktionen.Enabled = Value
+        deMonthYear.Enabled = Value
+        tlRechJournal.Enabled = Value
+        bbiClose.Enabled = Value
+        grpMandantInfo.Enabled = Not Value
+
+#Region "SEPA Welvonia Copy"
+        ' The option is read again on every mode switch and then decides the sub-group filter in
+        ' RefreshGrid.
+        bolFBGZuordnungVorhanden = C_Optionen.GetNumber("SEPA_FBG_ZUORDNUNG_VORHANDEN") <> 0
+#End Region
+    End Sub
+
+    Private Sub refreshTV()
+
+        Dim MainNode As DevExpress.XtraTreeList.Nodes.TreeListNode = Nothing
+        Dim CatNode As DevExpress.XtraTreeList.Nodes.TreeListNode = Nothing
+        Dim SubNode As DevExpress.XtraTreeList.Nodes.TreeListNode = Nothing
+        Dim ParentNode As DevExpress.XtraTreeList.Nodes.TreeListNode = Nothing 'Das ist der "Root" Node, TreeList hat aber nur einen Parent Node ohne Eltern.
+
+        ' The root Tag "Beiträge" and the fee-type IDs on the child nodes serve two uses. They are
+        ' checked against the rights in treeviewRecursive, and the checked IDs form the IN list in
+        ' RefreshGrid.
+        MainNode = tlRechJournal.AppendNode(New Object() {ColString("25")}, ParentNode)
+        MainNode.HasChildren = True
+        MainNode.Tag = "Beiträge"
+
+        ' Only permitted fee types are shown, in LDNR order.
+        Dim TempTab As DataTable = C_Data.Table("select LANG, ID, NUMMER from  T_BEITRAGTYP where UNZULASSIG = 0 ORDER BY LDNR")
+        For i As Integer = 0 To TempTab.Rows.Count - 1
+            CatNode = tlRechJournal.AppendNode(New Object() {TempTab.Rows(i)("LANG").ToString}, MainNode)
+            CatNode.HasChildren = True
+            CatNode.Tag = TempTab.Rows(i)("ID").ToString
+            CatNode.HasChildren = False
+        Next i
+        TempTab = Nothing
+        Dim t As DevExpress.XtraTreeList.Nodes.TreeListNodes
+
+        t = tlRechJournal.Nodes
+        treeviewRecursive(t)
+
+        tlRechJournal.ExpandToLevel(0)
+        tlRechJournal.OptionsView.RootCheckBoxStyle = DevExpress.XtraTreeList.NodeCheckBoxStyle.Radio
+        tlRechJournal.OptionsView.CheckBoxStyle = DevExpress.XtraTreeList.DefaultNodeCheckBoxStyle.Check
+        tlRechJournal.OptionsView.RootCheckBoxStyle = DevExpress.XtraTreeList.NodeCheckBoxStyle.Check
+        tlRechJournal.Refresh()
+    End Sub
+
+    Private Sub refreshMandant(ByVal ID_ADR As Integer)
+
+        Dim strSQL As String
+
+        strSQL = ""
+        ' TOP 1 with this ordering prefers the account flagged for fees, then invoice, then
+        ' credit. The left joins with ISNULL keep the address when it has no permitted bank row,
+        ' and then the bank fields come back empty.
+        strSQL = "select TOP 1 isnull(VORNAME + ' ', '')  + isnull(name,'') as Name, " & vbCr _
+            & " strasse, isnull(PLZ + ' ', '')   + isnull(ORT,'') as ORT, " & vbCr _
+            & " ADR_BANK.GLAUBIGER_ID, " & vbCr _
+            & " ADR_BANK.IBAN, " & vbCr _
+            & " T_BLZ.KURZ as Bank, " & vbCr _
+            & " T_BLZ.BIC " & vbCr _
+            & " from adr  " & vbCr _
+            & " left join ADR_BANK on adr.id = ADR_BANK.ID_ADR " & vbCr _
+            & " Left Join T_BLZ on ADR_BANK.ID_T_BLZ = T_BLZ.ID " & vbCr _
+            & " where adr.ID = " & ID_ADR & " and ISNULL(ADR_BANK.UNZULASSIG,0) = 0 " & vbCr _
+            & " order by ADR_BANK.BEITRAEGE desc, ADR_BANK.RECHNUNG desc, ADR_BANK.GUTSCHRIFT desc "
+
+        Dim TempTab As DataTable = C_Data.Table(strSQL)
+
+        ' This runs at most once because of TOP 1. When no row comes back, the text boxes keep
+        ' their previous values.
+        For i = 0 To TempTab.Rows.Count - 1
+            Me.txtMandant.Text = TempTab.Rows(i)("Name").ToString
+            Me.txtStrasse.Text = TempTab.Rows(i)("strasse").ToString
+            Me.txtPLZOrt.Text = TempTab.Rows(i)("ORT").ToString
+            Me.txtBank.Text = TempTab.Rows(i)("Bank").ToString
+            Me.txtBIC.Text = TempTab.Rows(i)("BIC").ToString
+            Me.txtIBAN.Text = TempTab.Rows(i)("IBAN").ToString
+            Me.txtGlaubID.Text = TempTab.Rows(i)("GLAUBIGER_ID").ToString
+        Next
+        TempTab = Nothing
+
+    End Sub
+
+    ''' <summary>
+    ''' Nodes the rights check rejects are hidden along with their whole subtree.
+    ''' </summary>
+    Private Shared Sub treeviewRecursive(ByRef tnc As DevExpress.XtraTreeList.Nodes.TreeListNodes)
+        For Each tn As DevExpress.XtraTreeList.Nodes.TreeListNode In tnc
+            tn.ImageIndex = 0
+            tn.SelectImageIndex = 1
+            tn.Visible = True
+            tn.Visible = C_Rights.IsNodeVisible(tn.Tag)
+            If tn.Nodes.Count Then treeviewRecursive(tn.Nodes)
+        Next
+    End Sub
 
 End Class

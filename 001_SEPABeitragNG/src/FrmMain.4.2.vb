@@ -5,12 +5,12 @@ Imports DevExpress.XtraReports.UI
 Imports DevExpress.XtraTreeList
 Imports DevExpress.XtraTreeList.Columns
 Imports DevExpress.XtraTreeList.Nodes
-Imports MidetorBeitrag.ClConstant
-Imports MidetorBeitrag.ClReportFunctions
-Imports MidetorCommCore
+Imports SEPA_Beitrag_NG.ClConstant
+Imports SEPA_Beitrag_NG.ClReportFunctions
+Imports MelriTo
 Imports CalbeTra
-Imports MidetorCommGlDxCore.ClConst
-Imports MidetorDALCore
+Imports WfpCommGlDx.ClConst
+Imports WfpDAL
 Imports MidetorOpenXMLCore
 Imports MidetorOpenXMLCore.ClOpenXML
 

@@ -3,13 +3,13 @@ Imports System.Xml
 Imports DevExpress.DataAccess.Native.Sql
 Imports DevExpress.Utils.Serializing
 Imports DevExpress.XtraReports.UI
-Imports WfpCommCore
-Imports WfpCommGlDxCore
+Imports MelriTo
+Imports WfpCommGlDx
 Imports DevExpress.XtraBars.Ribbon
 Imports DevExpress.XtraReports.UI.PivotGrid
 Imports DevExpress.XtraSplashScreen
-Imports WfpDALCore
-Imports WfpLocCore
+Imports WfpDAL
+Imports WfpLoc
 Imports ObtaTro
 Imports WfpOpenXMLCore
 Imports CylaRa

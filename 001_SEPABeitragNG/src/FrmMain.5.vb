@@ -11,8 +11,8 @@ Imports System.Diagnostics
 
 
 Imports ObtaTro.R_CustAddon
-Imports MidetorCommCore.C_MssgBox
-Imports MidetorCommCore
+Imports MelriTo.C_MssgBox
+Imports MelriTo
 Imports ObtaTro
 
 Partial Public Class FrmMain
@@ -75,7 +75,7 @@ Partial Public Class FrmMain
         ' This runs before the report is constructed so that the shared report data holds the
         ' current user, ACL and language.
         FillReportVaribles()
-        Dim CustReport As New R_CustAddon(PathReportTemplate, ID_Kopf, ID_AddOn, False)
+        Dim CustReport As New ObtaTro.R_CustAddon(PathReportTemplate, ID_Kopf, ID_AddOn, False)
         Dim CreateDocument As Boolean = False
 
         If Not Ids_Items = "" Then
@@ -104,7 +104,7 @@ Partial Public Class FrmMain
     Private Shared Sub FillReportVaribles()
         C_RepSharedData.ID_USER = C_SharedData.ID_User
         C_RepSharedData.ID_ACL = C_SharedData.ID_ACL
-        C_RepSharedData.Language = MidetorLocCore.C_Loc.Language
+        C_RepSharedData.Language = WfpLoc.C_Loc.Language
     End Sub
 
     ''' <summary>
@@ -413,7 +413,7 @@ Partial Public Class FrmMain
                 ' batches of up to 101, joined by CRLF, and a batch is also sent after the last
                 ' row.
                 If Zeile = arIdsToWrite.Count - 1 OrElse UBound(strSQL) > 100 Then
-                    MidetorDALCore.C_Data.ExecuteSQL(Join(strSQL, vbCrLf))
+                    WfpDAL.C_Data.ExecuteSQL(Join(strSQL, vbCrLf))
                     ReDim strSQL(0)
                 End If
 

@@ -10,10 +10,10 @@ Imports DevExpress.XtraPrinting
 Imports DevExpress.XtraPrinting.BarCode
 Imports DevExpress.XtraReports.UI
 
-Imports WfpCommCore
+Imports MelriTo
 Imports CalbeTra
-Imports WfpCommGlDxCore
-Imports WfpDALCore
+Imports WfpCommGlDx
+Imports WfpDAL
 Imports ObtaTro
 Imports WfpOpenXMLCore
 

@@ -2,8 +2,8 @@ Imports DevExpress.XtraBars
 Imports DevExpress.XtraEditors.Controls
 Imports DevExpress.XtraEditors.Repository
 Imports CalbeTra.C_GlobalCore
-Imports WfpCommGlDxCore.C_GridDX
-Imports WfpLocCore.C_Loc
+Imports WfpCommGlDx.C_GridDX
+Imports WfpLoc.C_Loc
 Imports DevExpress.XtraGrid.Views.Grid.ViewInfo
 Imports DevExpress.XtraGrid.Views.Grid
 Imports DevExpress.XtraGrid.Views.Base
@@ -15,11 +15,11 @@ Imports DevExpress.XtraEditors.DXErrorProvider
 Imports DevExpress.Skins
 Imports DevExpress.XtraEditors
 
-Imports WfpDALCore.C_Data
-Imports WfpCommCore.C_SharedData
-Imports WfpCommCore.C_Optionen
-Imports WfpCommCore.C_MssgBox
-Imports WfpCommCore.C_Path
+Imports WfpDAL.C_Data
+Imports MelriTo.C_SharedData
+Imports MelriTo.C_Optionen
+Imports MelriTo.C_MssgBox
+Imports MelriTo.C_Path
 Imports System.IO
 Imports System.Text
 Imports WfpOpenXMLCore.C_OpenXML
@@ -90,10 +90,10 @@ Partial Public Class FrmMain
         GetPathFromSetting = GetSetting(strSetting, "Text")
 
         If (GetPathFromSetting = "") Then
-            Meldung("Pfad nicht eingestellt: " & strSetting, WfpCommCore.ucMssgBoxTyp.Critical, "", "")
+            Meldung("Pfad nicht eingestellt: " & strSetting, MelriTo.ucMssgBoxTyp.Critical, "", "")
         Else
             If Not Directory.Exists(GetPathFromSetting) Then
-                Meldung("FE-GL-58{" & GetPathFromSetting & "}", WfpCommCore.ucMssgBoxTyp.Critical, "", "")
+                Meldung("FE-GL-58{" & GetPathFromSetting & "}", MelriTo.ucMssgBoxTyp.Critical, "", "")
             End If
         End If
 
@@ -351,12 +351,12 @@ Partial Public Class FrmMain
         strPfad = GetSetting("PFAD_FIBU_BMD", "Text")
 
         If (strPfad = "") Then
-            Meldung("FE-G1-24{" & ColString("1799") & "}", WfpCommCore.ucMssgBoxTyp.Critical, "", "")
+            Meldung("FE-G1-24{" & ColString("1799") & "}", MelriTo.ucMssgBoxTyp.Critical, "", "")
             Return
         End If
 
         If Not Directory.Exists(strPfad) Then
-            Meldung("FE-GL-58{" & strPfad & "}", WfpCommCore.ucMssgBoxTyp.Critical, "", "")
+            Meldung("FE-GL-58{" & strPfad & "}", MelriTo.ucMssgBoxTyp.Critical, "", "")
             Return
         End If
 
@@ -389,12 +389,12 @@ Partial Public Class FrmMain
         strPfad = GetSetting("PFAD_FIBU_BMD", "Text")
 
         If (strPfad = "") Then
-            Meldung("FE-G1-24{" & ColString("1799") & "}", WfpCommCore.ucMssgBoxTyp.Critical, "", "")
+            Meldung("FE-G1-24{" & ColString("1799") & "}", MelriTo.ucMssgBoxTyp.Critical, "", "")
             Return
         End If
 
         If Not Directory.Exists(strPfad) Then
-            Meldung("FE-GL-58{" & strPfad & "}", WfpCommCore.ucMssgBoxTyp.Critical, "", "")
+            Meldung("FE-GL-58{" & strPfad & "}", MelriTo.ucMssgBoxTyp.Critical, "", "")
             Return
         End If
 
@@ -465,6 +465,48 @@ Partial Public Class FrmMain
     End Sub
 
     Private Sub lcMonatszeitraum_Click(sender As Object, e As EventArgs) Handles lcMonatszeitraum.Click
+
+    End Sub
+
+    ' Found only in FrmMain.7.2.vb, which is left out of the build.
+    Private Sub bbiErstellen_ItemClick(sender As Object, e As ItemClickEventArgs) Handles bbiErstellen.ItemClick
+
+        Dim Beitragsart As String = ""
+        Dim AdrID As String = ""
+        Dim ErstellenFuerZahlart As String = beiErstellenFuerZahlart.EditValue
+
+        ' In a Visual Basic string comparison an EditValue of Nothing equals "", so an unselected
+        ' payment type stops here.
+        If ErstellenFuerZahlart = "" Then
+            MsgBox("Sie müssen erst auswählen, für welche Zahlart Sie die Belege erstellen wollen." & vbCr & "Beitragserstellung abgebrochen.")
+            Exit Sub
+        End If
+
+        If beBelegnummerStart.EditValue Is Nothing Or deBelegdatum.EditValue Is Nothing Or deFaelligkeit.EditValue Is Nothing Then
+            MsgBox("Eine Startnummer für Belegnummer, das Belegdatum und das Fälligkeitsdatum muss eingegeben werden." & vbCr & "Beitragserstellung abgebrochen.")
+            Exit Sub
+        End If
+
+        Dim alleSelectedBeitr As List(Of DevExpress.XtraTreeList.Nodes.TreeListNode) = tlRechJournal.GetAllCheckedNodes
+
+        For Each selectedBeitrag As DevExpress.XtraTreeList.Nodes.TreeListNode In alleSelectedBeitr
+            Beitragsart = selectedBeitrag.Tag
+            AdrID = selectedBeitrag(0).ToString
+            InsertBeitragInWFP32Table("0" & Beitragsart, AdrID, ErstellenFuerZahlart)
+            ' The grid is reloaded after every single insert, not once at the end.
+            RefreshGrid(0)
+        Next
+
+        ' Beitragsart keeps the Tag of the last checked node. It is still empty when no node was
+        ' checked or when that last Tag was empty, and then SetBelegNummern is skipped, even
+        ' though any earlier inserts have already run.
+        If Beitragsart = "" Then
+            MsgBox("Es wurde kein Beitragstyp ausgewählt.")
+            Exit Sub
+        End If
+
+        ' Receipt numbers are assigned only after all checked members have been inserted.
+        SetBelegNummern()
 
     End Sub
 End Class

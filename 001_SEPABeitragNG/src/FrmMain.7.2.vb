@@ -7,10 +7,10 @@ Imports DevExpress.XtraGrid.Columns
 Imports DevExpress.XtraEditors.Drawing
 Imports System.Windows.Forms.VisualStyles
 Imports DevExpress.Skins
-Imports WfpCommCore
-Imports WfpCommGlDxCore
-Imports WfpLocCore
-Imports WfpDALCore
+Imports MelriTo
+Imports WfpCommGlDx
+Imports WfpLoc
+Imports WfpDAL
 Imports DevExpress.Utils
 Imports DevExpress.XtraBars
 
@@ -247,7 +247,7 @@ Partial Public Class FrmMain
                 ' DBNull converts to an empty string, so both missing and blank values get the
                 ' critical error mark.
                 If sender.GetRowCellValue(e.RowHandle, e.Column.FieldName).ToString = "" Then
-                    C_GridDX.ErrorCell(e, DevExpress.XtraEditors.DXErrorProvider.ErrorType.Critical, WfpLocCore.C_Loc.MeldungText("FE-GL-10"))
+                    C_GridDX.ErrorCell(e, DevExpress.XtraEditors.DXErrorProvider.ErrorType.Critical, WfpLoc.C_Loc.MeldungText("FE-GL-10"))
                 End If
         End Select
     End Sub

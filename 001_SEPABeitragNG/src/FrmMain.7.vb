@@ -1,10 +1,10 @@
 Imports System.IO
-Imports Microsoft.Data.SqlClient
+Imports System.Data.SqlClient
 Imports DevExpress.XtraReports.UI
-Imports WfpCommCore
-Imports WfpCommCore.C_MssgBox
-Imports WfpDALCore.C_Data
-Imports WfpDALCore.C_ConnStr
+Imports MelriTo
+Imports MelriTo.C_MssgBox
+Imports WfpDAL.C_Data
+Imports WfpDAL.C_ConnStr
 Imports ObtaTro
 
 Partial Public Class FrmMain
@@ -149,7 +149,7 @@ Partial Public Class FrmMain
     End Sub
 
 
-    Private Sub FrmMain_Shown(sender As Object, e As EventArgs)
+    Private Sub FrmMain_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         InitReportsList()
         InitExportTypes()
 

@@ -2,7 +2,7 @@ Imports DevExpress.XtraBars
 Imports DevExpress.XtraEditors
 Imports DevExpress.XtraGrid.Views.Grid
 Imports DevExpress.XtraTreeList.Columns
-Imports WfpDALCore.C_Data
+Imports WfpDAL.C_Data
 
 Partial Public Class FrmMain
     Inherits DevExpress.XtraBars.Ribbon.RibbonForm

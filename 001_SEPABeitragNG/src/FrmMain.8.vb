@@ -5,8 +5,8 @@ Imports DevExpress.Data.ExpressionEditor
 Imports DevExpress.Utils
 Imports DevExpress.XtraRichEdit.Commands
 Imports DevExpress.XtraSplashScreen
-Imports WfpCommCore
-Imports WfpDALCore
+Imports MelriTo
+Imports WfpDAL
 Imports ObtaTroLib.WfpCoreComm
 Imports WfpOpenXMLCore
 Imports Microsoft.Office.Interop
@@ -256,13 +256,13 @@ Partial Public Class FrmMain
         RefreshGrid(0)
     End Sub
 
-    Private Sub bbiSendMail_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub bbiSendMail_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbiSendMail.ItemClick
         If C_MssgBox.ucMssgBox("Wollen sie " & gvJournal.SelectedRowsCount & " Mails im Hintergrund versenden?", vbYesNo, "Mailversand", "") = vbYes Then
             OutlookVersand(False)
         End If
     End Sub
 
-    Private Sub bbiOpenMail_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub bbiOpenMail_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbiOpenMail.ItemClick
         If C_MssgBox.ucMssgBox("Wollen sie " & gvJournal.SelectedRowsCount & " Mails öffnen?", vbYesNo, "Mails öffnen", "") = vbYes Then
             OutlookVersand(True)
         End If
@@ -308,7 +308,7 @@ Partial Public Class FrmMain
             Try
                 ' A file stored on disk takes precedence. Otherwise the stored document bytes are
                 ' written into the PDF export folder under DOC_FILENAME and attached from there.
-                If System.IO.Path.Exists(_filePath) Then
+                If System.IO.File.Exists(_filePath) Then
                     _outlookMail.Attachments.Add(_filePath)
                 ElseIf Not IsDBNull(readSqlData.Rows(0)("DOKUMENT_FILE")) Then
                     Dim _tmpFile As String = Path.Combine(GetPathFromSetting("SEPA_MGBEITRAG_PDF_EXPORT_PFAD"), readSqlData.Rows(0)("DOC_FILENAME").ToString())
@@ -319,7 +319,7 @@ Partial Public Class FrmMain
                 ' The e-invoice file is attached only if it exists on disk.
                 _filePath = readSqlData.Rows(0)("XRECH_DIRECTORY").ToString() & readSqlData.Rows(0)("XRECH_FILENAME").ToString()
 
-                If System.IO.Path.Exists(_filePath) Then
+                If System.IO.File.Exists(_filePath) Then
                     _outlookMail.Attachments.Add(_filePath)
                 End If
 
@@ -369,7 +369,7 @@ Partial Public Class FrmMain
         prgBar.Visible = False
     End Sub
 
-    Private Sub btnDesignReport_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub btnDesignReport_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles btnDesignReport.ItemClick
         Dim reportPath As String = Nothing
 
         ' Tag holds the report layout path. If a path is set but the file is missing, the method

@@ -5,13 +5,13 @@ Imports System.ComponentModel
 Imports DevExpress.XtraReports.UI
 Imports DevExpress.XtraEditors.Controls
 Imports DevExpress.XtraGrid.Columns
-Imports WfpCommCore
+Imports MelriTo
 Imports DevExpress.XtraSplashScreen
 Imports DevExpress.XtraReports.RichEdit
 Imports DevExpress.XtraPrinting
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraBars.Ribbon
-Imports WfpCommGlDxCore
+Imports WfpCommGlDx
 
 Partial Public Class FrmMain
     Inherits DevExpress.XtraBars.Ribbon.RibbonForm
@@ -44,7 +44,7 @@ Partial Public Class FrmMain
                        where " & IIf(bolFBGZuordnungVorhanden, " ISNULL(ADR_WB.ID_ADR_WBFBG,0) =  " & FBG & " AND ", " ") & "
                          WFP32_DOKUMENTE.ID in (" & strDocIDs & ") 
                          and WFP32_DOKUMENTE.BUCHUNGSJAHR = '" & deMonthYear.DateTime.Year & "'"
-                    WfpDALCore.C_Data.ExecuteSQL(Sql)
+                    WfpDAL.C_Data.ExecuteSQL(Sql)
                     MsgBox("Das Zahldatum wurde erfolgreich gesetzt.")
                 End If
 
@@ -69,7 +69,7 @@ Partial Public Class FrmMain
                     If i = arr.Count - 1 OrElse UBound(str) > 100 Then
 
                         Sql = Join(str, vbCrLf)
-                        WfpDALCore.C_Data.ExecuteSQL(Sql)
+                        WfpDAL.C_Data.ExecuteSQL(Sql)
                         ReDim str(0)
                     End If
                 Next
@@ -165,9 +165,9 @@ Partial Public Class FrmMain
         'Muss ausgeführt werden, weil u.U. in anderern Versionen zuvor ein Sub-Report ausgeführt wurde, welcher die ID_User und ID_ACL maskiert hat
         Dim lngID_User As Integer = 0
         Dim lngID_ACL As Integer = 20201125
-        ObtaTro.C_RepSharedData.SetConnectionString = WfpDALCore.C_ConnStr.ConnStrWfpNg("Report")
-        ObtaTro.C_RepSharedData.ID_USER = WfpCommCore.C_SharedData.ID_User
-        ObtaTro.C_RepSharedData.ID_ACL = WfpCommCore.C_SharedData.ID_ACL
+        ObtaTro.C_RepSharedData.SetConnectionString = WfpDAL.C_ConnStr.ConnStrWfpNg("Report")
+        ObtaTro.C_RepSharedData.ID_USER = MelriTo.C_SharedData.ID_User
+        ObtaTro.C_RepSharedData.ID_ACL = MelriTo.C_SharedData.ID_ACL
         FillADDON_SELECTED_IDS()
         Dim rp As New ObtaTro.R_CustAddon(strReportTemplate, lngID_User, lngID_ACL, False)
         Return rp
@@ -194,8 +194,8 @@ Partial Public Class FrmMain
             If info.Exists Then strPathReports = bbiPreview.Tag Else Exit Sub
         End If
 
-        Dim bolSEPA_PDF_EINZEL_PRO_BELEG = WfpCommCore.C_Optionen.GetNumber("SEPA_PDF_EINZEL_PRO_BELEG")
-        Dim bolSEPA_PDF_IN_DB_SPEICHERN = WfpCommCore.C_Optionen.GetNumber("SEPA_PDF_IN_DB_SPEICHERN")
+        Dim bolSEPA_PDF_EINZEL_PRO_BELEG = MelriTo.C_Optionen.GetNumber("SEPA_PDF_EINZEL_PRO_BELEG")
+        Dim bolSEPA_PDF_IN_DB_SPEICHERN = MelriTo.C_Optionen.GetNumber("SEPA_PDF_IN_DB_SPEICHERN")
         If bolSEPA_PDF_EINZEL_PRO_BELEG Then 'und  das Template wurde entsprechend ausgewählt
             'Anstatt nur den Report Editor aufzurufen
             'Wenn in Rollout Beitrag.frx geöffnet wird, dann pdfs in allen Gruppen erzeugen!
@@ -282,8 +282,8 @@ Partial Public Class FrmMain
             strEdit = " UPDATE WFP32_DOKUMENTE SET DOC_FILENAME = '" & Replace(strBelegNr, "'", "''") & ".PDF' , DOC_DIRECTORY = '" & Replace(dlgSave.InitialDirectory, "'", "''") & "' 
                     FROM WFP32_DOKUMENTE 
                     inner join ADDON_SELECTED_IDS on ADDON_SELECTED_IDS.ID_SELECTED = WFP32_DOKUMENTE.ID 
-                    WHERE ID_ADDON = 20201125 And ADDON_SELECTED_IDS.ID_USERS =  " & WfpCommCore.C_SharedData.ID_User & " And ADDON_SELECTED_IDS.ID_ACL = " & WfpCommCore.C_SharedData.ID_ACL
-            WfpDALCore.C_Data.ExecuteSQL(strEdit)
+                    WHERE ID_ADDON = 20201125 And ADDON_SELECTED_IDS.ID_USERS =  " & MelriTo.C_SharedData.ID_User & " And ADDON_SELECTED_IDS.ID_ACL = " & MelriTo.C_SharedData.ID_ACL
+            WfpDAL.C_Data.ExecuteSQL(strEdit)
 
         ElseIf bolSEPA_PDF_IN_DB_SPEICHERN = True Then
             DokumentImportieren(strBelegNr & ".pdf", dlgSave.InitialDirectory)
@@ -300,10 +300,10 @@ Partial Public Class FrmMain
         fs.Read(doc, 0, fs.Length)
         fs.Close()
         Dim cmd As New SqlCommand
-        cmd.Connection = WfpDALCore.C_Data.GetSqlConnection
+        cmd.Connection = WfpDAL.C_Data.GetSqlConnection
         cmd.CommandText = "UPDATE WFP32_DOKUMENTE SET DOC_FILENAME = @DOC_FILENAME,DOKUMENT_FILE=@DOKUMENT_FILE from WFP32_DOKUMENTE
                         inner join ADDON_SELECTED_IDS on ADDON_SELECTED_IDS.ID_SELECTED = WFP32_DOKUMENTE.ID 
-                           WHERE ID_ADDON = 20201125 And ADDON_SELECTED_IDS.ID_USERS =  " & WfpCommCore.C_SharedData.ID_User & " And ADDON_SELECTED_IDS.ID_ACL = " & WfpCommCore.C_SharedData.ID_ACL
+                           WHERE ID_ADDON = 20201125 And ADDON_SELECTED_IDS.ID_USERS =  " & MelriTo.C_SharedData.ID_User & " And ADDON_SELECTED_IDS.ID_ACL = " & MelriTo.C_SharedData.ID_ACL
         cmd.Parameters.Add(New SqlParameter("@DOC_FILENAME", strDocument))
         cmd.Parameters.Add(New SqlParameter("@DOKUMENT_FILE", doc))
 
@@ -370,7 +370,7 @@ Partial Public Class FrmMain
                     group by  ADR.ID,  ADR.NUMMER  ) as NEW on NEW.ID_ADR =  WFP32_DOKUMENTE.ID_ADR
                     where WFP32_DOKUMENTE.ID in (" & strIDs & ")  "
 
-                    WfpDALCore.C_Data.ExecuteSQL(sql)
+                    WfpDAL.C_Data.ExecuteSQL(sql)
                     RefreshGrid(0)
                 End If
 

@@ -5,8 +5,8 @@ Imports System.Windows.Forms
 Imports DevExpress.XtraEditors
 Imports DevExpress.XtraGrid.Views.Grid
 
-Imports WfpDALCore
-Imports WfpCommCore
+Imports WfpDAL
+Imports MelriTo
 Imports DevExpress.XtraReports.UI
 
 Partial Public Class FrmMain
@@ -16,7 +16,7 @@ Partial Public Class FrmMain
     ''' Exports each selected journal row as its own XML file and counts failures, so the user sees
     ''' one summary at the end rather than stopping at the first error.
     ''' </summary>
-    Private Sub bbiExportXRech_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub bbiExportXRech_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbiExportXRech.ItemClick
         Dim xmlExportObj As New XRech("1", "2", "")
 
         Dim dtKopfData As DataTable

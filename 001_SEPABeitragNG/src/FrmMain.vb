@@ -1,14 +1,14 @@
 Imports DevExpress.Utils
 Imports DevExpress.XtraGrid.Columns
-Imports Microsoft.Data.SqlClient
+Imports System.Data.SqlClient
 Imports SEPA_Beitrag_NG.mdlGeneral
-Imports MidetorDALCore
-Imports MidetorLocCore
+Imports WfpDAL
+Imports WfpLoc
 Imports MidetorOpenXMLCore
-Imports MidetorCommCore
+Imports MelriTo
 Imports DevExpress.XtraGrid.Views.Base
 Imports DevExpress.Accessibility.Internal
-Imports MidetorCommGlDxCore
+Imports WfpCommGlDx
 Imports DevExpress.XtraEditors
 Imports DevExpress.Utils.Svg
 Imports DevExpress.Utils.Menu
@@ -115,9 +115,12 @@ Partial Public Class FrmMain
     Dim ColString As Collection
     Dim focusedGv As DevExpress.XtraGrid.Views.Grid.GridView
     Dim bolLoad As Boolean
+#If False Then ' declared with their initial values in FrmMain.2.2.vb
     Dim colDetail As Collection
     Dim alDel As ArrayList
+#End If
     Dim bolFBGZuordnungVorhanden As Boolean
+#If False Then
     Private currentSkin As DevExpress.Skins.Skin
     ''' <summary>
     ''' Both strings start as Nothing, not as an empty string. A check that compares only against ""
@@ -125,5 +128,6 @@ Partial Public Class FrmMain
     ''' </summary>
     Private strPathLogFile As String
     Private strWhereALCFilter As String
+#End If
 
 End Class

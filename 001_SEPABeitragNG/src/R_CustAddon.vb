@@ -1,5 +1,5 @@
-Imports WfpCommCore.C_SharedData
-Imports WfpDALCore.C_ConnStr
+Imports MelriTo.C_SharedData
+Imports WfpDAL.C_ConnStr
 Public Class R_CustAddon
     Dim ID_KOPF As Integer = 0
     Dim ID_AddOn As Integer = 0

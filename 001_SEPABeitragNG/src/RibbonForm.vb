@@ -14,9 +14,9 @@ Public Class RibbonForm
     Private Function CreateReport(ByVal strReportTemplate As String) As XtraReport
         Dim ModuleID As Integer
         ModuleID = 20201125
-        ObtaTro.C_RepSharedData.SetConnectionString = WfpDALCore.C_Data.GetSqlConnectionString
-        ObtaTro.C_RepSharedData.ID_USER = WfpCommCore.C_SharedData.ID_User
-        ObtaTro.C_RepSharedData.ID_ACL = WfpCommCore.C_SharedData.ID_ACL
+        ObtaTro.C_RepSharedData.SetConnectionString = WfpDAL.C_Data.GetSqlConnectionString
+        ObtaTro.C_RepSharedData.ID_USER = MelriTo.C_SharedData.ID_User
+        ObtaTro.C_RepSharedData.ID_ACL = MelriTo.C_SharedData.ID_ACL
 
         Dim tempRep As New ObtaTro.R_CustAddon(strReportTemplate, 0, ModuleID, False)
 

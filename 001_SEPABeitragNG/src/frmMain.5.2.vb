@@ -8,8 +8,8 @@ Imports DevExpress.XtraGrid.Columns
 Imports DevExpress.XtraPrinting
 Imports DevExpress.XtraReports.UI
 Imports CalbeTra.C_Global
-Imports WfpCommCore.C_Optionen
-Imports WfpCommCore
+Imports MelriTo.C_Optionen
+Imports MelriTo
 
 Partial Public Class FrmMain
     Inherits DevExpress.XtraBars.Ribbon.RibbonForm
@@ -330,7 +330,7 @@ Partial Public Class FrmMain
                 ' only adds a blank line to the join.
                 If intRow = COLclm.Count - 1 OrElse UBound(strSQL) > 100 Then
                     strSumSQL = Join(strSQL, vbCrLf)
-                    WfpDALCore.C_Data.ExecuteSQL(strSumSQL)
+                    WfpDAL.C_Data.ExecuteSQL(strSumSQL)
                     ReDim strSQL(0)
                 End If
             Next

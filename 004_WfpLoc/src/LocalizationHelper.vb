@@ -7,7 +7,7 @@ Imports DevExpress.XtraBars
 Imports DevExpress.XtraEditors
 Imports WfpDAL
 
-Partial Public Class LocalizationHelper
+Partial Public Class C_Loc
   Shared _Language As String
   Shared _StringTable As String
   Shared ReadOnly _colMeldung As New Collection
@@ -176,6 +176,19 @@ Partial Public Class LocalizationHelper
     LoadColString = colKeys
   End Function
   ''' <summary>
+  ''' The same in another language; "" or the current language loads in the current one.
+  ''' </summary>
+  Public Shared Function LoadColString(TypString As Integer, Id_Strings As String, pLanguage As String) As Collection
+    If pLanguage = "" OrElse pLanguage = _Language Then Return LoadColString(TypString, Id_Strings)
+    Dim strLanguage As String = _Language
+    _Language = pLanguage
+    Try
+      Return LoadColString(TypString, Id_Strings)
+    Finally
+      _Language = strLanguage
+    End Try
+  End Function
+  ''' <summary>
   ''' Returns False as soon as the control or any ancestor has XtraUserControl as its grandparent
   ''' base type; otherwise it returns True at the top of the chain.
   ''' </summary>
@@ -188,6 +201,76 @@ Partial Public Class LocalizationHelper
   End Function
   Public Shared Sub LoadFormStrings(ByRef fForm As Object)
     LoadFormStrings(fForm, "")
+  End Sub
+  ''' <summary>
+  ''' Localises a form. Every caption ending in "$" (the form, its controls, grid and tree list
+  ''' columns, ribbon pages, groups and items) is a German placeholder and gets the text of the
+  ''' same string in the current language; without one it just loses the "$". The controls and
+  ''' ribbon items named in the tooltip table for this form and module get their tooltips.
+  ''' Controls inside the maker's user controls are left to those controls.
+  ''' </summary>
+  Public Shared Sub LoadFormStrings(ByRef fForm As Object, pModule As String)
+    Dim dtToolTip As DataTable = C_Data.Table("SELECT CONTROL, HEADER, BODY, FOOTER FROM " & ToolTipTable() & " WHERE FORM = @FORM AND MODULE = @MODULE AND LANGUAGE = @LANGUAGE",
+                                              New SqlParameter() {C_Data.ParBindNVarCh("@FORM", 100, fForm.Name), C_Data.ParBindNVarCh("@MODULE", 100, pModule), C_Data.ParBindNVarCh("@LANGUAGE", 3, _Language)})
+    fForm.Text = FormString(fForm.Text)
+    SetFormStrings(fForm.Controls, dtToolTip)
+    If TypeOf fForm Is DevExpress.XtraBars.Ribbon.RibbonForm AndAlso fForm.Ribbon IsNot Nothing Then
+      For Each page As DevExpress.XtraBars.Ribbon.RibbonPage In fForm.Ribbon.Pages
+        page.Text = FormString(page.Text)
+        For Each group As DevExpress.XtraBars.Ribbon.RibbonPageGroup In page.Groups
+          group.Text = FormString(group.Text)
+        Next
+      Next
+      For Each item As BarItem In fForm.Ribbon.Items
+        item.Caption = FormString(item.Caption)
+        SetFormToolTip(item, item.Name, dtToolTip)
+      Next
+    End If
+    SpecialSetStrings(fForm.Controls)
+  End Sub
+
+  Private Shared Sub SetFormStrings(ctrlCol As Control.ControlCollection, dtToolTip As DataTable)
+    For Each ctrl As Control In ctrlCol
+      If Not ParentTypCtrl(ctrl) Then Continue For
+      ctrl.Text = FormString(ctrl.Text)
+      SetFormToolTip(ctrl, ctrl.Name, dtToolTip)
+      If TypeOf ctrl Is DevExpress.XtraGrid.GridControl AndAlso TypeOf CType(ctrl, DevExpress.XtraGrid.GridControl).MainView Is GridView Then
+        For Each col As GridColumn In CType(CType(ctrl, DevExpress.XtraGrid.GridControl).MainView, GridView).Columns
+          col.Caption = FormString(col.Caption)
+        Next
+      ElseIf TypeOf ctrl Is DevExpress.XtraTreeList.TreeList Then
+        For Each col As DevExpress.XtraTreeList.Columns.TreeListColumn In CType(ctrl, DevExpress.XtraTreeList.TreeList).Columns
+          col.Caption = FormString(col.Caption)
+        Next
+      End If
+      If ctrl.Controls.Count <> 0 Then SetFormStrings(ctrl.Controls, dtToolTip)
+    Next
+  End Sub
+
+  ''' <summary>
+  ''' "Bearbeiten$" gives the current language's text of the string whose German text is
+  ''' "Bearbeiten"; a caption without "$" stays as it is.
+  ''' </summary>
+  Private Shared Function FormString(strCaption As String) As String
+    If strCaption Is Nothing OrElse Not strCaption.EndsWith("$") Then Return strCaption
+    Dim strText As String = strCaption.Substring(0, strCaption.Length - 1)
+    Dim dt As DataTable = C_Data.Table("SELECT S.BEZEICHNUNG FROM " & StringTable & " S INNER JOIN STRINGS D ON D.ID = S.ID AND D.TYP = S.TYP WHERE D.LANGUAGE = 'DE' AND D.BEZEICHNUNG = @TEXT AND S.LANGUAGE = @LANGUAGE",
+                                       New SqlParameter() {C_Data.ParBindNVarCh("@TEXT", 4000, strText), C_Data.ParBindNVarCh("@LANGUAGE", 3, _Language)})
+    If dt.Rows.Count = 0 Then Return strText
+    Return dt.Rows(0)(0).ToString
+  End Function
+
+  ''' <summary>
+  ''' Sets the tooltip of a control or bar item that has a SuperTip and a row in the tooltip table.
+  ''' </summary>
+  Private Shared Sub SetFormToolTip(obj As Object, strName As String, dtToolTip As DataTable)
+    If strName = "" OrElse obj.GetType.GetProperty("SuperTip") Is Nothing Then Return
+    For Each dr As DataRow In dtToolTip.Rows
+      If dr.Item("CONTROL").ToString = strName Then
+        obj.SuperTip = SetToolTip(dr)
+        Return
+      End If
+    Next
   End Sub
 
   Private Shared Sub SpecialSetStrings(ctrlCol As Control.ControlCollection)
@@ -206,7 +289,7 @@ Partial Public Class LocalizationHelper
           CType(ctrl, BindingNavigator).PositionItem.ToolTipText = "Aktueller Eintrag"
           CType(ctrl, BindingNavigator).CountItem.ToolTipText = "Anzahl Eintrage"
         Case "ucHelp"
-          CType(ctrl, WfpControlLib.ucHelp).Language = _Language
+          CType(ctrl, WfpControlLibCore.ucHelp).Language = _Language
       End Select
     Next
   End Sub

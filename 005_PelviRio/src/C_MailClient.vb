@@ -98,7 +98,7 @@ Public Class C_MailClient
         ' 0 means no size limit. The mail goes out in one piece, and OnEmailSended reports success
         ' only here, since failures are raised inside the send methods.
         If _mailMaxEmailSize = 0 Then
-            If _mailSettings.UseSmtpClientNet Then
+            If _mailSettings.UseSmtpClient Then
                 ' CreateMailContent runs outside any Try, so an invalid address makes MailAddress
                 ' throw to the caller of SendEmail.
                 mailSended = Send_Client_Net(CreateMailContent)
@@ -127,7 +127,7 @@ Public Class C_MailClient
                 ' object the caller passed in.
                 _mailData = mDataItem
                 allAttachemntList.AddRange(_mailData.MailAttachment)
-                If _mailSettings.UseSmtpClientNet Then
+                If _mailSettings.UseSmtpClient Then
                     mailSended = Send_Client_Net(CreateMailContent)
                 Else
                     mailSended = Send_Client_MailKit(CreateMailContent)
@@ -292,7 +292,7 @@ Public Class C_MailClient
         If _mailSettings.SmtpDomain <> "" Then cred.Domain = _mailSettings.SmtpDomain
         ' Setting UseDefaultCredentials resets Credentials, so the explicit credentials below must
         ' be assigned after it is switched back to False, never before.
-        client.UseDefaultCredentials = True 'This line is important.
+        client.UseDefaultCredentials = Not _mailSettings.UseUserCredentials 'This line is important.
         If _mailSettings.UseUserCredentials Then
             client.UseDefaultCredentials = False
             client.Credentials = cred
@@ -338,6 +338,8 @@ Public Class C_MailClient
                 ' Writes the message through non-public System.Net.Mail members found by
                 ' reflection. If they are not found, the call throws, the catch below records the
                 ' error and the caller's path is cleared.
+                ' Mono's System.Net.Mail has no MailWriter: there MimeKit writes the same message.
+                If GetType(System.Net.Mail.SmtpClient).Assembly.GetType("System.Net.Mail.MailWriter") Is Nothing Then MimeMessage.CreateFromMailMessage(pMessage).WriteTo(outStream) : Exit Try
                 Dim mailWriterContructor As ConstructorInfo = _
                   GetType(System.Net.Mail.SmtpClient).Assembly _
                   .GetType("System.Net.Mail.MailWriter") _
@@ -381,8 +383,8 @@ Public Class C_MailClient
         Dim IPublicClient As IPublicClientApplication
 
         Dim pcaOptions As PublicClientApplicationOptions = New PublicClientApplicationOptions
-        pcaOptions.ClientId = _mailSettings.OAuthClientId
-        pcaOptions.TenantId = _mailSettings.OAuthTenantId
+        pcaOptions.ClientId = _mailSettings.AplicationClientId
+        pcaOptions.TenantId = _mailSettings.AplicationTenantId
         pcaOptions.RedirectUri = _mailSettings.OAuthRedirectUri
         IPublicClient = PublicClientApplicationBuilder.CreateWithApplicationOptions(pcaOptions).Build()
         Dim scopes As String() = Split(_mailSettings.OAuthScopes, ";")
@@ -405,7 +407,7 @@ Public Class C_MailClient
             Try
                 ' SecureSocketOptions.Auto lets MailKit choose SSL or STARTTLS from the port and
                 ' server, so SmtpSSL does not affect this path.
-                client.Connect(_mailSettings.SmtpHost, _mailSettings.SmtpPort, SecureSocketOptions.Auto)
+                client.Connect(_mailSettings.SmtpHost, CInt(_mailSettings.SmtpPort), SecureSocketOptions.Auto)
                 If Not client.IsConnected Then
                     AddErrorMsg("Connection-Fehler: The connection to the server is not established")
                     RaiseEvent OnEmailSended(_mailData, False, "The connection to the server is not established")
@@ -430,7 +432,7 @@ Public Class C_MailClient
                 ' Authentication is attempted only when UseUserCredentials is set. Otherwise the
                 ' mail is sent over the connected, unauthenticated session.
                 If _mailSettings.UseUserCredentials Then
-                    If (_mailSettings.UseAuthenticateOAuth2) Then
+                    If (_mailSettings.UseOAuth2Client) Then
                         Dim oauth As SaslMechanismOAuth2 = Nothing
                         ' Runs the async sign-in on the thread pool and blocks on Result so that a
                         ' caller's synchronization context cannot deadlock the wait. Failures

@@ -1,9 +1,9 @@
-Imports MidetorControlLib.ucText
-Imports MidetorControlLib.ucDate
-Imports MidetorControlLib.ucNumber
-Imports MidetorControlLib.ucHelp
-Imports MidetorControlLib.ucCheckbox
-Imports MidetorControlLib.ucRTF
+Imports WfpControlLibCore.ucText
+Imports WfpControlLibCore.ucDate
+Imports WfpControlLibCore.ucNumber
+Imports WfpControlLibCore.ucHelp
+Imports WfpControlLibCore.ucCheckbox
+Imports WfpControlLibCore.ucRTF
 ''' <summary>
 ''' Applies the stored input-lock and required-field settings to the controls of a form.
 ''' </summary>
@@ -35,7 +35,7 @@ Public Class C_Controls
             End If
         End If
 
-        Dim dtEingabe As DataTable = MidetorDAL.C_Data.Table(strSQL)
+        Dim dtEingabe As DataTable = WfpDAL.C_Data.Table(strSQL)
         For Each drEinst As DataRow In dtEingabe.Rows
             If drEinst("FELD").ToString <> "" Then
                 ' Find also searches nested containers; only the first match is used.
@@ -43,27 +43,27 @@ Public Class C_Controls
                 If ctrlFins.Length Then
                     ' Matching is by exact type name, so controls of derived types are skipped.
                     If ctrlFins(0).GetType.Name = "ucDate" Then
-                        CType(ctrlFins(0), MidetorControlLib.ucDate).ValueLock = Not drEinst("EINGABE")
-                        CType(ctrlFins(0), MidetorControlLib.ucDate).ValueRequired = drEinst("PLICHT")
+                        CType(ctrlFins(0), WfpControlLibCore.ucDate).ValueLock = Not drEinst("EINGABE")
+                        CType(ctrlFins(0), WfpControlLibCore.ucDate).ValueRequired = drEinst("PLICHT")
                         clEingabe.Add(New Object() {ctrlFins(0).Name, CBool(Not drEinst("EINGABE")), CBool(drEinst("PLICHT"))})
                     ElseIf ctrlFins(0).GetType.Name = "ucHelp" Then
-                        CType(ctrlFins(0), MidetorControlLib.ucHelp).ValueLock = Not drEinst("EINGABE")
-                        CType(ctrlFins(0), MidetorControlLib.ucHelp).ValueRequired = drEinst("PLICHT")
+                        CType(ctrlFins(0), WfpControlLibCore.ucHelp).ValueLock = Not drEinst("EINGABE")
+                        CType(ctrlFins(0), WfpControlLibCore.ucHelp).ValueRequired = drEinst("PLICHT")
                         clEingabe.Add(New Object() {ctrlFins(0).Name, CBool(Not drEinst("EINGABE")), CBool(drEinst("PLICHT"))})
                     ElseIf ctrlFins(0).GetType.Name = "ucNumber" Then
-                        CType(ctrlFins(0), MidetorControlLib.ucNumber).ValueLock = Not drEinst("EINGABE")
-                        CType(ctrlFins(0), MidetorControlLib.ucNumber).ValueRequired = drEinst("PLICHT")
+                        CType(ctrlFins(0), WfpControlLibCore.ucNumber).ValueLock = Not drEinst("EINGABE")
+                        CType(ctrlFins(0), WfpControlLibCore.ucNumber).ValueRequired = drEinst("PLICHT")
                         clEingabe.Add(New Object() {ctrlFins(0).Name, CBool(Not drEinst("EINGABE")), CBool(drEinst("PLICHT"))})
                     ElseIf ctrlFins(0).GetType.Name = "ucText" Then
-                        CType(ctrlFins(0), MidetorControlLib.ucText).ValueLock = Not drEinst("EINGABE")
-                        CType(ctrlFins(0), MidetorControlLib.ucText).ValueRequired = drEinst("PLICHT")
+                        CType(ctrlFins(0), WfpControlLibCore.ucText).ValueLock = Not drEinst("EINGABE")
+                        CType(ctrlFins(0), WfpControlLibCore.ucText).ValueRequired = drEinst("PLICHT")
                         clEingabe.Add(New Object() {ctrlFins(0).Name, CBool(Not drEinst("EINGABE")), CBool(drEinst("PLICHT"))})
                     ElseIf ctrlFins(0).GetType.Name = "ucRTF" Then
-                        CType(ctrlFins(0), MidetorControlLib.ucRTF).ValueLock = Not drEinst("EINGABE")
-                        CType(ctrlFins(0), MidetorControlLib.ucRTF).ValueRequired = drEinst("PLICHT")
+                        CType(ctrlFins(0), WfpControlLibCore.ucRTF).ValueLock = Not drEinst("EINGABE")
+                        CType(ctrlFins(0), WfpControlLibCore.ucRTF).ValueRequired = drEinst("PLICHT")
                         clEingabe.Add(New Object() {ctrlFins(0).Name, CBool(Not drEinst("EINGABE")), CBool(drEinst("PLICHT"))})
                     ElseIf ctrlFins(0).GetType.Name = "ucCheckbox" Then
-                        CType(ctrlFins(0), MidetorControlLib.ucCheckbox).ValueLock = Not drEinst("EINGABE")
+                        CType(ctrlFins(0), WfpControlLibCore.ucCheckbox).ValueLock = Not drEinst("EINGABE")
                         ' Checkboxes have no required flag, so it is recorded as False.
                         clEingabe.Add(New Object() {ctrlFins(0).Name, CBool(Not drEinst("EINGABE")), False})
                     End If

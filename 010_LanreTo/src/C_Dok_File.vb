@@ -4,7 +4,7 @@
 ''' </summary>
 Public MustInherit Class C_Dok_File
     Private _PathDokInFilesystem As String
-    Private ReadOnly _ColString As Collection = MidetorLoc.C_Loc.LoadColString(0, "205,311,2608,2609")
+    Private ReadOnly _ColString As Collection = WfpLoc.C_Loc.LoadColString(0, "205,311,2608,2609")
     Public MustOverride Sub ConvertFile(ByRef meform As Form)
 
     Public ReadOnly Property ColString() As Collection
@@ -47,8 +47,8 @@ Public MustInherit Class C_Dok_File
                 System.IO.Directory.CreateDirectory(strPath)
                 ret = True
             Catch ex As Exception
-                Call MidetorComm.C_MssgBox.ucMssgBox("Fehler: " & vbCrLf & vbCrLf & "Path: " & strPath.ToString & vbCrLf & vbCrLf & ex.Message, MidetorComm.ucMssgBoxTyp.Err)
-                Call MidetorComm.C_MssgBox.Meldung("FE-GL-58{" & IIf(System.IO.Directory.Exists(strPath) = False, vbCrLf & strPath, "") & "}", MidetorComm.ucMssgBoxTyp.Err)
+                Call MelriTo.C_MssgBox.ucMssgBox("Fehler: " & vbCrLf & vbCrLf & "Path: " & strPath.ToString & vbCrLf & vbCrLf & ex.Message, MelriTo.ucMssgBoxTyp.Err)
+                Call MelriTo.C_MssgBox.Meldung("FE-GL-58{" & IIf(System.IO.Directory.Exists(strPath) = False, vbCrLf & strPath, "") & "}", MelriTo.ucMssgBoxTyp.Err)
             End Try
         Else
             ret = True
@@ -62,7 +62,7 @@ Public MustInherit Class C_Dok_File
                 System.IO.File.AppendText(strPath & "\testdruckwrite.txt").Close()
                 System.IO.File.Delete(strPath & "\testdruckwrite.txt")
             Catch ex As Exception
-                Call MidetorComm.C_MssgBox.ucMssgBox("Fehler: keine rechte für schreiben." & vbCrLf & vbCrLf & "Path: " & strPath.ToString & vbCrLf & vbCrLf & ex.Message, MidetorComm.ucMssgBoxTyp.Err)
+                Call MelriTo.C_MssgBox.ucMssgBox("Fehler: keine rechte für schreiben." & vbCrLf & vbCrLf & "Path: " & strPath.ToString & vbCrLf & vbCrLf & ex.Message, MelriTo.ucMssgBoxTyp.Err)
                 ret = False
             End Try
         End If
@@ -83,7 +83,7 @@ Public MustInherit Class C_Dok_File
             fs.Close()
             ret = True
         Catch ex As Exception
-            Call MidetorComm.C_MssgBox.ucMssgBox("Fehler: " & vbCrLf & vbCrLf & "Path: " & fileName & vbCrLf & vbCrLf & ex.Message, MidetorComm.ucMssgBoxTyp.Err)
+            Call MelriTo.C_MssgBox.ucMssgBox("Fehler: " & vbCrLf & vbCrLf & "Path: " & fileName & vbCrLf & vbCrLf & ex.Message, MelriTo.ucMssgBoxTyp.Err)
         End Try
         Return ret
     End Function

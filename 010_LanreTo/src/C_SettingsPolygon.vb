@@ -1,4 +1,4 @@
-Imports MidetorComm
+Imports MelriTo
 
 ''' <summary>
 ''' Holds the fill brush and border pen for one polygon kind. The type string also forms the stored

@@ -10,7 +10,7 @@ Imports DevExpress.Utils
 Imports DevExpress.XtraEditors
 Imports DevExpress.XtraGrid
 Imports LanreTo
-Imports WfpComm.C_EncryptDecrypt
+Imports MelriTo.C_EncryptDecrypt
 Imports System.Data.OleDb
 
 Partial Public Class C_Gen

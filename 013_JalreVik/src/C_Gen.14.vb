@@ -12,12 +12,12 @@ Imports System.Xml.Linq
 Imports System.Runtime.Serialization.Formatters.Binary
 
 Imports DevExpress.XtraSplashScreen
-Imports MidetorComm
-Imports MidetorComm.C_MssgBox
-Imports MidetorComm.C_WaitSplash
+Imports MelriTo
+Imports MelriTo.C_MssgBox
+Imports MelriTo.C_WaitSplash
 Imports MidetorCommGl
 Imports MidetorControlFrm
-Imports MidetorDAL.C_Data
+Imports WfpDAL.C_Data
 
 Partial Public Class C_Gen
 
@@ -101,7 +101,7 @@ Partial Public Class C_Gen
             Next i
 
             SplashScreenManager.Default.SetWaitFormDescription("Tabelle .... PREVIEWROW_FORMAT")
-            Dim Table As DataTable = MidetorDAL.C_Data.Table("SELECT ID, PREVIEWROW_FORMAT CONFIG, RELATION FROM MODELS WHERE  PREVIEWROW_FORMAT IS NOT NULL")
+            Dim Table As DataTable = WfpDAL.C_Data.Table("SELECT ID, PREVIEWROW_FORMAT CONFIG, RELATION FROM MODELS WHERE  PREVIEWROW_FORMAT IS NOT NULL")
             For tr As Integer = 0 To Table.Rows.Count - 1
                 Dim id As Integer = CInt(Table.Rows(tr).Item("ID"))
                 Dim config As String = Table.Rows(tr).Item("CONFIG").ToString()
@@ -162,7 +162,7 @@ Partial Public Class C_Gen
 
             ' Fehler wenn nach gen_typ sortiert?
             ' Spaltenreihenfolge ändern> von hinten nach vorne
-            Dim table2 As DataTable = MidetorDAL.C_Data.Table("SELECT ID, GEN_TYP, ID_FELD FROM STRINGS_FELDS_CUST WHERE ID_FELD >=1000 " & _
+            Dim table2 As DataTable = WfpDAL.C_Data.Table("SELECT ID, GEN_TYP, ID_FELD FROM STRINGS_FELDS_CUST WHERE ID_FELD >=1000 " & _
                  " ORDER BY ID_FELD DESC")
             For tr As Integer = 0 To table2.Rows.Count - 1
                 Dim idCustFeld As Integer
@@ -242,7 +242,7 @@ Partial Public Class C_Gen
         ' model that fails is reported and skipped, and the function still returns True.
         Dim DX_ModelId As Integer = 0
         ' VIEW_COCKPIT models are never converted.
-        Dim table3 As DataTable = MidetorDAL.C_Data.Table("SELECT ID, RELATION,NAME FROM MODELS WHERE RELATION <> 'VIEW_COCKPIT' AND " & _
+        Dim table3 As DataTable = WfpDAL.C_Data.Table("SELECT ID, RELATION,NAME FROM MODELS WHERE RELATION <> 'VIEW_COCKPIT' AND " & _
                                             " DX_MODEL IS NOT NULL")
         For tr As Integer = 0 To table3.Rows.Count - 1
             Try

@@ -60,7 +60,7 @@ Partial Public Class C_Gen
 
         ' One transaction spans all five tables, so a failure in any row leaves every table
         ' unchanged.
-        MidetorDAL.C_Data.BeginTransaction()
+        WfpDAL.C_Data.BeginTransaction()
 
         ' OverflowException derives from ArithmeticException, so it must stay caught first or its
         ' handler is never reached.
@@ -73,24 +73,24 @@ Partial Public Class C_Gen
                 DoConvertion_GenIDs_Table(0, alAllIds, alAllLogIds, strTable, strColumn, strSQL)
             Next
 
-            MidetorDAL.C_Data.Commit()
+            WfpDAL.C_Data.Commit()
             Convert_Generator_IDS_Abschlag = True
             DevExpress.XtraSplashScreen.SplashScreenManager.CloseForm(False)
 
         Catch eox As OverflowException
             DevExpress.XtraSplashScreen.SplashScreenManager.CloseForm(False)
-            MidetorDAL.C_Data.Rollback()
-            MidetorComm.C_MssgBox.ucMssgBox("Fehler(OverflowException) Convert Ids Abschlag" &
-                                vbCrLf & eox.ToString, MidetorComm.ucMssgBoxTyp.Information, "", "")
+            WfpDAL.C_Data.Rollback()
+            MelriTo.C_MssgBox.ucMssgBox("Fehler(OverflowException) Convert Ids Abschlag" &
+                                vbCrLf & eox.ToString, MelriTo.ucMssgBoxTyp.Information, "", "")
         Catch eax As ArithmeticException
             DevExpress.XtraSplashScreen.SplashScreenManager.CloseForm(False)
-            MidetorDAL.C_Data.Rollback()
-            MidetorComm.C_MssgBox.ucMssgBox("Fehler(ArithmeticException) Convert Ids Abschlag" &
-                                vbCrLf & eax.ToString, MidetorComm.ucMssgBoxTyp.Information, "", "")
+            WfpDAL.C_Data.Rollback()
+            MelriTo.C_MssgBox.ucMssgBox("Fehler(ArithmeticException) Convert Ids Abschlag" &
+                                vbCrLf & eax.ToString, MelriTo.ucMssgBoxTyp.Information, "", "")
         Catch ex As Exception
             DevExpress.XtraSplashScreen.SplashScreenManager.CloseForm(False)
-            MidetorDAL.C_Data.Rollback()
-            MidetorComm.C_MssgBox.ucMssgBox("Fehler Convert Ids Abschlag" & vbCrLf & ex.ToString, MidetorComm.ucMssgBoxTyp.Information, "", "")
+            WfpDAL.C_Data.Rollback()
+            MelriTo.C_MssgBox.ucMssgBox("Fehler Convert Ids Abschlag" & vbCrLf & ex.ToString, MelriTo.ucMssgBoxTyp.Information, "", "")
         End Try
 
     End Function
@@ -103,7 +103,7 @@ Partial Public Class C_Gen
                                                  listLogistikIds As List(Of GeneratorColumn), strTable As String, strColumn As String, strSQL As String)
         Dim tbDef As DataTable, strNewConfig As String, strRelationTable As String = ""
 
-        tbDef = MidetorDAL.C_Data.Table(strSQL)
+        tbDef = WfpDAL.C_Data.Table(strSQL)
         For r As Integer = 0 To tbDef.Rows.Count - 1
             Dim hasChanged As Boolean = False
             Dim Id As Integer = CInt(tbDef.Rows(r)("ID"))
@@ -192,7 +192,7 @@ Partial Public Class C_Gen
                     ' Single quotes are doubled for the SQL literal. The "0" before the id keeps
                     ' it numeric: Id 15 gives "WHERE ID=015", which matches 15.
                     Dim strSQL_N As String = "UPDATE " & strTable & " SET " & strColumn & " = '" & Replace(strNewConfig, "'", "''") & "' WHERE ID=0" & Id
-                    MidetorDAL.C_Data.ExecuteSQL(strSQL_N)
+                    WfpDAL.C_Data.ExecuteSQL(strSQL_N)
                 End If
             Else
                 ' In this format '|' separates groups and ';' separates the entries inside a
@@ -251,7 +251,7 @@ Partial Public Class C_Gen
                     strNewConfig = Join(strRela, "|")
 
                     Dim strSQL_N As String = "UPDATE " & strTable & " SET " & strColumn & " = '" & Replace(strNewConfig, "'", "''") & "' WHERE ID=0" & Id
-                    MidetorDAL.C_Data.ExecuteSQL(strSQL_N)
+                    WfpDAL.C_Data.ExecuteSQL(strSQL_N)
 
                 End If
             End If

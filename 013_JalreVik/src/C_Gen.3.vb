@@ -1,7 +1,7 @@
 Imports LanreTo
-Imports MidetorComm.C_SharedData
-Imports MidetorCommGl
-Imports MidetorCommGlDx.C_GridDX
+Imports MelriTo.C_SharedData
+Imports MelriTo
+Imports WfpCommGlDx.C_GridDX
 
 Partial Public Class C_Gen
 
@@ -65,7 +65,7 @@ Partial Public Class C_Gen
                         " ON GEO_TYP_OBJECT_FIELD.ID_GEO_TYP_OBJECT_TABLE = GEO_TYP_OBJECT_TABLE.ID" &
                         " WHERE GEO_TYP_OBJECT_TABLE.TABLE_NAME_PHYSICAL = '" & Replace(Mid(pNodeTag, 13), "'", "''") & "' AND GEO_TYP_OBJECT_FIELD.IST_SYSTEM = 0 ORDER BY ISNULL(GEO_TYP_OBJECT_FIELD.LDNR,10000),GEO_TYP_OBJECT_FIELD.ID"
 
-            dtTAB = MidetorDAL.C_Data.Table(strFROM)
+            dtTAB = WfpDAL.C_Data.Table(strFROM)
             If dtTAB.Rows.Count > 0 Then
                 pStrFrom = Mid(pNodeTag, 13)
                 pStrWhere = Mid(C_Selection.ACL_ORG(pStrFrom, ID_ACL), 6)
@@ -196,7 +196,7 @@ Partial Public Class C_Gen
 
             If pRefreshDataSource Then
                 GCgvCardPreview = CType(pGcLvByRef.MainView, DevExpress.XtraGrid.Views.Grid.GridView)
-                GCgvCardPreviewDataSource = MidetorDAL.C_Data.Table(strFROM)
+                GCgvCardPreviewDataSource = WfpDAL.C_Data.Table(strFROM)
                 pGcLvByRef.DataSource = GCgvCardPreviewDataSource
                 GCgvCardPreview.OptionsCustomization.AllowQuickHideColumns = False
 
@@ -304,7 +304,7 @@ Partial Public Class C_Gen
                 cb.Items.Clear()
                 ' Füllen
                 For i = 0 To UBound(arrTyp, 2)
-                    cb.Items.Add(New MidetorCommGl.MyList(arrTyp(1, i), arrTyp(0, i), arrTyp(2, i), arrTyp(3, i)))
+                    cb.Items.Add(New MelriTo.MyList(arrTyp(1, i), arrTyp(0, i), arrTyp(2, i), arrTyp(3, i)))
                 Next
 
                 cb = Nothing
@@ -315,7 +315,7 @@ Partial Public Class C_Gen
                 ' füllen
                 For i = 0 To UBound(arrTyp, 2)
                     ' ComboBoxEdit items get only the text and id, not the extra values.
-                    ccb.Items.Add(New MidetorCommGl.MyList(arrTyp(1, i), arrTyp(0, i)))
+                    ccb.Items.Add(New MelriTo.MyList(arrTyp(1, i), arrTyp(0, i)))
                 Next
 
                 ccb = Nothing

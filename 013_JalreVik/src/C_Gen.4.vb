@@ -2,8 +2,8 @@ Imports DevExpress.XtraEditors
 Imports DevExpress.XtraGrid.Columns
 Imports DevExpress.XtraGrid.Views.Base
 Imports System.Data.SqlClient
-Imports WfpComm.C_TextFl
-Imports WfpComm.C_TextKonst
+Imports MelriTo.C_TextFl
+Imports MelriTo.C_TextKonst
 Imports DevExpress.Utils
 
 Partial Public Class C_Gen

@@ -1,9 +1,9 @@
 Imports DevExpress.XtraEditors
 Imports System.Data.SqlClient
-Imports MidetorComm
+Imports MelriTo
 Imports MidetorCommGl
-Imports MidetorCommGlDx
-Imports MidetorDAL
+Imports WfpCommGlDx
+Imports WfpDAL
 Imports LanreTo.C_DefDB.ENUMtableName
 Imports LanreTo.C_GenSql
 Imports LanreTo.C_GlobNGcomm.TableName

@@ -1,5 +1,5 @@
-Imports MidetorLoc.C_Loc
-Imports MidetorDAL.C_Data
+Imports WfpLoc.C_Loc
+Imports WfpDAL.C_Data
 
 Partial Public Class C_Gen
 #Region "alHAB"

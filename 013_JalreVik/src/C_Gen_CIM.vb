@@ -1,7 +1,7 @@
-Imports MidetorCommGl
+Imports MelriTo
 Imports MidetorComm
 Imports MidetorCommDx
-Imports MidetorLoc
+Imports WfpLoc
 ''' <summary>
 ''' Column catalogue for consignment notes based on CIM_KOPF. ComboTypArr lists the ids a user can
 ''' pick, GetColumn maps each id to its SQL expression and format, and GetFrom adds the joins it
@@ -113,7 +113,7 @@ Public Class C_Gen_CIM
                                  ByRef pstrFormatByRef As String,
                                  ByRef pstrAgregateByRef As String) As String
 
-        Dim dicStrCols As System.Collections.Generic.Dictionary(Of String, StringsColumn) = MidetorLoc.C_Loc.LoadColString(0, "1294,1295")
+        Dim dicStrCols As System.Collections.Generic.Dictionary(Of String, StringsColumn) = WfpLoc.C_Loc.LoadColString(0, "1294,1295")
 
         Dim strret As String = ""
         pstrAgregateByRef = ""

@@ -1,18 +1,18 @@
-Imports MidetorDAL.C_Data
-Imports MidetorComm.C_Comm
-Imports MidetorComm.S_Comm
+Imports WfpDAL.C_Data
+Imports MelriTo.C_Comm
+Imports MelriTo.S_Comm
 Imports DevExpress.XtraGrid.Columns
 Imports DevExpress.Utils
-Imports MidetorLoc.C_Loc
-Imports MidetorCommGl.C_CommGl
-Imports MidetorCommGl.K_CommGl
-Imports MidetorCommGl.S_CommGl
+Imports WfpLoc.C_Loc
+Imports MelriTo.C_CommGl
+Imports MelriTo.K_CommGl
+Imports MelriTo.S_CommGl
 Imports DevExpress.XtraEditors
 Imports MidetorControlFrm.F_ControlFrm
 Imports LanreTo.KwpNGcomm
 Imports LanreTo.lingualRefs
-Imports MidetorCommGlDx
-Imports MidetorCommGl.C_CommStrings
+Imports WfpCommGlDx
+Imports MelriTo.C_CommStrings
 
 Partial Public Class C_Gen
 
@@ -35,7 +35,7 @@ Partial Public Class C_Gen
         ' alike share a group key. In SQL Server, with the default null concatenation setting, a
         ' NULL KURZ makes LV_TYP NULL, and ToString then gives an empty group key. ISNULL on
         ' IST_AUSGANGSRECHNUNG keeps the comparison below away from DBNull.
-        Dim dtAdrKat As DataTable = MidetorDAL.C_Data.Table("SELECT ID, ISNUll(BEZEICHNUNG_VERTRAG ,ISNULL(LANG,KURZ)) AS LANG ,TYP, '(HVVTK'+ LEFT(KURZ,2) + ')'  LV_TYP , ISNULL(IST_AUSGANGSRECHNUNG,0) IST_AUSGANGSRECHNUNG " &
+        Dim dtAdrKat As DataTable = WfpDAL.C_Data.Table("SELECT ID, ISNUll(BEZEICHNUNG_VERTRAG ,ISNULL(LANG,KURZ)) AS LANG ,TYP, '(HVVTK'+ LEFT(KURZ,2) + ')'  LV_TYP , ISNULL(IST_AUSGANGSRECHNUNG,0) IST_AUSGANGSRECHNUNG " &
                                                     " FROM T_KAT_ADRESS WHERE ISNULL(UNZULASSIG,0)=0 AND ISNULL(IST_RECHNUNG,0)=1 ORDER BY LDNR")
         ' ORDER BY LDNR fixes each category's i, and i feeds the position-based IDs. An empty
         ' result adds no columns.

@@ -1,4 +1,4 @@
-Imports MidetorLoc.C_Loc
+Imports WfpLoc.C_Loc
 
 Public Class C_Gen_LGS_TDN
   Inherits C_Gen
@@ -230,7 +230,7 @@ Public Class C_Gen_LGS_TDN
     pstrAgregateByRef = ""
     pstrFormatByRef = ""
     ' Texts 1294 and 1295 are the two labels used by the CASE expressions in ids 56 and 57.
-    Dim lcolLoc = MidetorLoc.C_Loc.LoadColString(0, "1294,1295")
+    Dim lcolLoc = WfpLoc.C_Loc.LoadColString(0, "1294,1295")
 
     Select Case pId
       Case 1 'ID

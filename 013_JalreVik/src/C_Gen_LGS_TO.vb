@@ -1,4 +1,4 @@
-Imports MidetorLoc
+Imports WfpLoc
 ''' <summary>
 ''' Column catalogue for transport orders. ComboTypArr offers slot ids with labels, GetColumn maps
 ''' an id to its SQL expression and format, and GetFrom supplies the join that expression needs.

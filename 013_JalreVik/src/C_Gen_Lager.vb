@@ -135,7 +135,7 @@ Public Class C_Gen_Lager
     ''' Builds two columns for every goods type that appears in any inventory or stock booking.
     ''' </summary>
     Public Shared Sub LoadLagerArtikel()
-        Dim dic As Microsoft.VisualBasic.Collection = MidetorLoc.C_Loc.LoadColString(2, "4001,4134")
+        Dim dic As Microsoft.VisualBasic.Collection = WfpLoc.C_Loc.LoadColString(2, "4001,4134")
 
         Dim c As StringsColumn = C_Gen.LoadGeneratorColString("", 1, "3170").Item("3170") 'Column
 
@@ -147,7 +147,7 @@ Public Class C_Gen_Lager
             "LAGERBUCHUNG.ID_T_WARENKATALOG_ABGANG FROM LAGERBUCHUNG) LS INNER JOIN WARENKATALOG ON " & _
             "WARENKATALOG.ID = LS.ID_T_WARENKATALOG GROUP BY LS.ID_T_WARENKATALOG,WARENKATALOG.KURZ " & _
             "ORDER BY LS.ID_T_WARENKATALOG"
-        Dim dt As DataTable = MidetorDAL.C_Data.Table(s)
+        Dim dt As DataTable = WfpDAL.C_Data.Table(s)
         s = ""
         Dim sMenge As String
         For i As Integer = 0 To dt.Rows.Count - 1

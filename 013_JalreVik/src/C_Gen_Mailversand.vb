@@ -36,7 +36,7 @@ Public Class C_Gen_Mailversand
     End Sub
 
     Public Function GetColumn(pTyp As String, ByVal pId As Integer, ByVal pAgregate As Boolean, pInGroupBy As Boolean, ByRef pstrFormatByRef As String, ByRef pstrAgregateByRef As String) As String
-        Dim dic As Microsoft.VisualBasic.Collection = MidetorLoc.C_Loc.LoadColString(0, "1294,1295")
+        Dim dic As Microsoft.VisualBasic.Collection = WfpLoc.C_Loc.LoadColString(0, "1294,1295")
         Dim s As String = ""
 
         pstrAgregateByRef = ""

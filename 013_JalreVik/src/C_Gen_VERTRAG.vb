@@ -1,7 +1,7 @@
 Imports DevExpress.XtraEditors.Controls
 Imports LanreTo
-Imports WfpComm.C_Comm
-Imports WfpComm.C_Comm.enumStringsColumn
+Imports MelriTo.C_Comm
+Imports MelriTo.C_Comm.enumStringsColumn
 Imports WfpLoc.C_Loc
 Imports WfpDAL.C_DAL
 Imports LanreTo.C_GlobV

@@ -1,5 +1,5 @@
 Imports JalreVik.C_Gen
-Imports At = WfpComm.C_SharedData
+Imports At = MelriTo.C_SharedData
 Imports Data = WfpDAL.C_Data
 Public Class C_Selection
     ''' <summary>

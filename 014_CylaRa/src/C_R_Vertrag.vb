@@ -1,5 +1,5 @@
 Imports LanreTo
-Imports MidetorDAL.C_Data
+Imports WfpDAL.C_Data
 Imports JalreVik
 Imports DevExpress.DataAccess.Excel
 
