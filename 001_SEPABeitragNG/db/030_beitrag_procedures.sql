@@ -24,36 +24,6 @@ LANGUAGE sql AS $$
     WHERE D.ID = cust_wfp_FIBU_ADDISON_Buchungsdatei.ID_Rechkopf
 $$;
 
--- Cost centres for the FiBu (Kostenstellen.csv): one per forestry association.
-CREATE FUNCTION cust_wfp_FIBU_ADDISON_Umsetzung_Export()
-RETURNS TABLE (KOSTENSTELLE varchar, BEZEICHNUNG varchar)
-LANGUAGE sql AS $$
-    SELECT A.NUMMER, A.KURZBEZEICHNUNG
-    FROM ADR A
-    INNER JOIN ADR_KAT K ON K.ID_ADR = A.ID
-    INNER JOIN T_KAT_ADRESS T ON T.ID = K.ID_T_KAT_ADRESS AND T.TYP = 'WBFBG'
-    WHERE A.UNZULASSIG = false
-    ORDER BY A.NUMMER
-$$;
-
--- Debtor addresses for the FiBu: the addresses of the category TYP given as SELEKTION (all categories
--- when empty), with their fee account.
-CREATE FUNCTION cust_wfp_FIBU_ADDISON_DebiKredi(SELEKTION varchar DEFAULT '', ART int DEFAULT 1)
-RETURNS TABLE (KONTO varchar, NAME varchar, VORNAME varchar, STRASSE varchar, PLZ varchar, ORT varchar,
-               IBAN varchar, BIC varchar)
-LANGUAGE sql AS $$
-    SELECT DISTINCT ON (A.NUMMER, A.ID) A.NUMMER, COALESCE(A.FIRMA, A.NAME), A.VORNAME, A.STRASSE, A.PLZ, A.ORT,
-           B.IBAN, Z.BIC
-    FROM ADR A
-    INNER JOIN ADR_KAT K ON K.ID_ADR = A.ID
-    INNER JOIN T_KAT_ADRESS T ON T.ID = K.ID_T_KAT_ADRESS
-    LEFT JOIN ADR_BANK B ON B.ID_ADR = A.ID AND B.UNZULASSIG = false
-    LEFT JOIN T_BLZ Z ON Z.ID = B.ID_T_BLZ
-    WHERE A.UNZULASSIG = false
-      AND (COALESCE(cust_wfp_FIBU_ADDISON_DebiKredi.SELEKTION, '') = '' OR T.TYP = cust_wfp_FIBU_ADDISON_DebiKredi.SELEKTION)
-    ORDER BY A.NUMMER, A.ID, B.BEITRAEGE DESC
-$$;
-
 -- Hands a document (its PDF) to the mail dispatch.
 CREATE FUNCTION cust_SEPA_MAILVERSAND(pID int, pID_ACL int, pID_USERS int, pDOCUMENT varchar,
                                       pDOCUMENT_FILE bytea, pIS_EMAIL boolean)

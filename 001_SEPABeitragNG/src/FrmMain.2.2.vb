@@ -94,9 +94,9 @@ Partial Public Class FrmMain
         Me.Show()
         tlRechJournal.Refresh()
 
-        ' The default payment reference text comes from the options entry
-        ' SEPA_MGBEITRAG_VERWENDUNGSZWECK.
-        txtVerwendungszweck.EditValue = C_Optionen.GetText("SEPA_MGBEITRAG_VERWENDUNGSZWECK")
+        ' The default payment reference text comes from SEPA_MGBEITRAG_VERWENDUNGSZWECK, where
+        ' Speichern stores it: the ACL's settings row, else the options entry.
+        txtVerwendungszweck.EditValue = GetSetting("SEPA_MGBEITRAG_VERWENDUNGSZWECK", "Text")
 
     End Sub
 

@@ -381,7 +381,8 @@ Partial Public Class FrmMain
                                     WHERE rk.ID = @ID_RECH_KOPF
                                     GROUP BY rk.BRUTTOPREIS, rk.NETTOPREIS, tka.IST_AUSGANGSRECHNUNG, ra.MWST_WIE_HOLZ, rkd.DATUM_RECH_DOKUMENT, rk.DATUM_ANDERUNG, rk.FIBUEXPORTDATUM, rk.DATUM_STORNO ")
 
-            For i As Integer = 0 To dtDetailBuchung.Rows.Count - 1
+            ' A fee document has no invoice header (RECH_KOPF) to check its lines against.
+            For i As Integer = 0 To If(dtPrf.Rows.Count = 0, -1, dtDetailBuchung.Rows.Count - 1)
                 ' AUSDRUCK_FEHLT is 1 when the document changed on or after its print date, so the
                 ' print no longer matches the data.
                 If dtPrf.Rows(0)("AUSDRUCK_FEHLT") = 1 Then
@@ -555,7 +556,7 @@ Partial Public Class FrmMain
 #Region "SEPA Welvonia Copy"
         ' The option is read again on every mode switch and then decides the sub-group filter in
         ' RefreshGrid.
-        bolFBGZuordnungVorhanden = C_Optionen.GetNumber("SEPA_FBG_ZUORDNUNG_VORHANDEN") <> 0
+        bolFBGZuordnungVorhanden = CBool(GetSetting("SEPA_FBG_ZUORDNUNG_VORHANDEN", "Number"))
 #End Region
     End Sub
 

@@ -443,7 +443,7 @@ Partial Public Class FrmMain
 
         If strValue Is Nothing Then
             strKategorie = Column
-            Select Case strKategorie
+            Select Case StrConv(strKategorie, VbStrConv.ProperCase)
                 Case "Text"
                     strValue = GetText(strSetting)
                 Case "Number"

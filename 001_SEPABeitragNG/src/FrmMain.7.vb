@@ -355,7 +355,7 @@ Partial Public Class FrmMain
                     WHERE ID_ADDON = 20201125" &
     " And ADDON_SELECTED_IDS.ID_USERS =  " & C_SharedData.ID_User &
     " And ADDON_SELECTED_IDS.ID_ACL = " & C_SharedData.ID_ACL,
-                       New SqlParameter() {ParBindNVarCh("@DOC_FILENAME", 4000, strBelegNr & ".PDF"),
+                       New SqlParameter() {ParBindNVarCh("@DOC_FILENAME", 4000, strBelegNr & ".pdf"),
                                            ParBindNVarCh("@DOC_DIRECTORY", 4000, saveFileDialog1.InitialDirectory)})
         ElseIf bolSEPA_PDF_IN_DB_SPEICHERN Then
             DokumentImportieren(strBelegNr & ".pdf", saveFileDialog1.InitialDirectory)
@@ -422,6 +422,7 @@ Partial Public Class FrmMain
                 strReportTemplate = CStr(bbiPreview.Tag)
             End If
         End If
+        btnDesignReport_ItemClick(sender, e)
 
     End Sub
 

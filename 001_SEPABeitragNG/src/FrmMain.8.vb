@@ -300,7 +300,7 @@ Partial Public Class FrmMain
             _mailRecipient = C_Data.Table("SELECT COALESCE(RECHNUNG_EMAIL,EMAIL,'') EMAIL FROM WFP32_DOKUMENTE INNER JOIN ADR ON ADR.ID = ID_ADR WHERE WFP32_DOKUMENTE.ID = " & _strIDs(x)).Rows(0).Item(0)
             _outlookMail.To = _mailRecipient
             _outlookMail.Subject = If(GetSetting("SEPA_MAIL_BETREFF", "TEXT"), "").ToString
-            _outlookMail.Body = If(GetSetting("SEPA_MAIL_INHALT", "TEXT"), "").ToString
+            _outlookMail.RTFBody = System.Text.Encoding.UTF8.GetBytes(If(GetSetting("SEPA_MAIL_INHALT", "TEXT"), "").ToString)
 
             readSqlData = C_Data.Table("SELECT ISNULL(DOC_DIRECTORY,'') DOC_DIRECTORY,ISNULL(DOC_FILENAME,'') DOC_FILENAME,CONCAT(GETDATE(),ISNULL(DOC_NUMMER,'_TMP')) DOC_NUMMER,DOKUMENT_FILE,XRECH_FILENAME,XRECH_DIRECTORY FROM WFP32_DOKUMENTE WHERE ID = " & _strIDs(x))
             _filePath = readSqlData.Rows(0)("DOC_DIRECTORY").ToString() & readSqlData.Rows(0)("DOC_FILENAME").ToString()

@@ -640,7 +640,7 @@ Partial Class FrmMain
         '
         'rpgDrucken
         '
-        Me.rpgDrucken.ItemLinks.Add(Me.bsiCoreRepTemplate)
+        Me.rpgDrucken.ItemLinks.Add(Me.bsiRepTemplate)
         Me.rpgDrucken.ItemLinks.Add(Me.btnDesignReport)
         Me.rpgDrucken.ItemLinks.Add(Me.bbiPreview)
         Me.rpgDrucken.ItemLinks.Add(Me.bbiExportPDF)

@@ -119,7 +119,8 @@ Public Class C_Position
     End Sub
 
     Private Shared Function LayoutFile(fForm As Form) As String
-        Dim strDir As String = If(C_SharedData.IniFilePath = "", Application.StartupPath, Path.GetDirectoryName(C_SharedData.IniFilePath))
+        ' The INI path is written with "\", which is no separator of paths everywhere.
+        Dim strDir As String = If(C_SharedData.IniFilePath = "", Application.StartupPath, Path.GetDirectoryName(C_SharedData.IniFilePath.Replace("\"c, Path.DirectorySeparatorChar)))
         Return Path.Combine(strDir, "Layout", C_SharedData.ID_User.ToString, fForm.Name & ".json")
     End Function
 

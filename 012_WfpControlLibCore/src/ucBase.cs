@@ -28,6 +28,7 @@ public abstract class ucBase : XtraUserControl, IWfpControls
   private ToolTipDelegate _toolTip;
   private CustStringDelegate _custString;
   private int _settingValue;
+  private int _captionWidth = CaptionWidth;
 
   public event IWfpControls.ValueEditChangedEventHandler ValueEditChanged;
   public event IWfpControls.ValueChangedEventHandler ValueChanged;
@@ -222,6 +223,21 @@ public abstract class ucBase : XtraUserControl, IWfpControls
     LayoutParts();
   }
 
+  /// <summary>The form's auto-scaling widens the caption column as it widens the control.</summary>
+  protected override void ScaleControl(SizeF factor, BoundsSpecified specified)
+  {
+    if ((specified & BoundsSpecified.Width) != 0)
+      _captionWidth = (int)Math.Round(_captionWidth * factor.Width);
+    base.ScaleControl(factor, specified);
+  }
+
+  /// <summary>Lays the parts out again after the form's auto-scaling has scaled them a second time.</summary>
+  protected override void OnLayout(LayoutEventArgs e)
+  {
+    base.OnLayout(e);
+    LayoutParts();
+  }
+
   /// <summary>Places caption and editor: caption left (a fixed column), on top, or not shown.</summary>
   private void LayoutParts()
   {
@@ -248,7 +264,7 @@ public abstract class ucBase : XtraUserControl, IWfpControls
     }
     else
     {
-      int w = Math.Min(CaptionWidth, Width / 2);
+      int w = Math.Min(_captionWidth, Width / 2);
       _label.SetBounds(0, 3, w, Height - 3);
       _editor.SetBounds(w, 0, Width - w, Height);
     }

@@ -120,15 +120,17 @@ Namespace DevExpress.DataAccess.Sql
 
         ''' <summary>Runs every query against the database and keeps the rows.</summary>
         Public Sub Fill()
-            Dim e As New ConfigureDataConnectionEventArgs(ConnectionName, ConnectionParameters)
-            RaiseEvent ConfigureDataConnection(Me, e)
-            If e.ConnectionParameters Is Nothing Then Throw New InvalidOperationException("SqlDataSource '" & Name & "': no connection parameters for connection '" & ConnectionName & "'.")
             Result.Relations.Clear()
             For i As Integer = Result.Tables.Count - 1 To 0 Step -1
                 Result.Tables(i).Constraints.Clear()
             Next
             Result.Tables.Clear()
+            Dim e As New ConfigureDataConnectionEventArgs(ConnectionName, ConnectionParameters)
+            RaiseEvent ConfigureDataConnection(Me, e)
             If Queries.Count = 0 Then Return
+            If e.ConnectionParameters Is Nothing OrElse String.IsNullOrEmpty(e.ConnectionParameters.GetConnectionString()) Then
+                Throw New InvalidOperationException("SqlDataSource '" & Name & "': no connection string for connection '" & ConnectionName & "'.")
+            End If
             Using conn As New SqlConnection(CleanConnectionString(e.ConnectionParameters.GetConnectionString()))
                 conn.Open()
                 For Each q As CustomSqlQuery In Queries

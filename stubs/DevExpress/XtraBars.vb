@@ -422,8 +422,19 @@ Namespace DevExpress.XtraBars
 
         Public Event EditValueChanged As EventHandler
 
-        Public Property EditWidth As Integer = 100
+        Private _editWidth As Integer = 100
+
         Public Property IEBehavior As Boolean
+
+        Public Property EditWidth As Integer
+            Get
+                Return _editWidth
+            End Get
+            Set(value As Integer)
+                _editWidth = value
+                UpdateViews()
+            End Set
+        End Property
 
         ''' <summary>The repository item whose editor is shown; links already shown get the new editor.</summary>
         Public Property Edit As RepositoryItem

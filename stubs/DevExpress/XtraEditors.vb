@@ -281,19 +281,31 @@ Namespace DevExpress.XtraEditors
         End Sub
     End Class
 
-    ''' <summary>A date picker. EditValue is a Date or Nothing (empty); DateTime is the date (MinValue when empty).</summary>
+    ''' <summary>
+    ''' A date box: the date is typed (in the display format or any date the culture reads) or chosen from the
+    ''' calendar the button drops down. EditValue is a Date or Nothing (empty); DateTime is MinValue when empty.
+    ''' </summary>
     Public Class DateEdit
         Inherits BaseEdit
 
-        Private ReadOnly _picker As New DateTimePicker With {.Dock = DockStyle.Fill, .Format = DateTimePickerFormat.Custom, .ShowCheckBox = False}
+        Private ReadOnly _box As New TextBox With {.Dock = DockStyle.Fill}
+        Private ReadOnly _button As New Button With {.Dock = DockStyle.Right, .Width = 20, .Text = "v", .FlatStyle = FlatStyle.System, .TabStop = False}
 
         Public Sub New()
-            Controls.Add(_picker)
-            Forward(_picker)
-            AddHandler _picker.ValueChanged, Sub()
-                                                 If Updating Then Return
-                                                 SetEditValue(_picker.Value, True)
-                                             End Sub
+            Controls.Add(_box)
+            Controls.Add(_button)
+            Forward(_box)
+            AddHandler _box.TextChanged, Sub()
+                                             If Updating Then Return
+                                             If _box.Text.Trim() = "" Then
+                                                 SetEditValue(Nothing, False)
+                                             Else
+                                                 Dim d = ParseDate(_box.Text)
+                                                 If d.HasValue Then SetEditValue(d.Value, False)
+                                             End If
+                                         End Sub
+            AddHandler _box.Leave, Sub() UpdateDisplay()
+            AddHandler _button.Click, Sub() ShowCalendar()
             AttachProperties(New RepositoryItemDateEdit)
         End Sub
 
@@ -306,9 +318,6 @@ Namespace DevExpress.XtraEditors
         Public Property DateTime As Date
             Get
                 If TypeOf EditValue Is Date Then Return CDate(EditValue)
-                If EditValue Is Nothing OrElse TypeOf EditValue Is DBNull Then Return Date.MinValue
-                Dim d As Date
-                If Date.TryParse(EditValue.ToString(), d) Then Return d
                 Return Date.MinValue
             End Get
             Set(value As Date)
@@ -316,19 +325,30 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
+        ''' <summary>Takes a Date; a String is read as a date; anything else (DBNull, unreadable text) empties it.</summary>
         Public Overrides Property EditValue As Object
             Get
                 Return MyBase.EditValue
             End Get
             Set(value As Object)
                 If TypeOf value Is String Then
-                    Dim d As Date
-                    If Date.TryParse(CStr(value), d) Then value = d Else value = Nothing
+                    Dim d = ParseDate(CStr(value))
+                    value = If(d.HasValue, CObj(d.Value), Nothing)
+                ElseIf Not TypeOf value Is Date Then
+                    value = Nothing
                 End If
-                If TypeOf value Is DBNull Then value = Nothing
                 MyBase.EditValue = value
             End Set
         End Property
+
+        Private Function ParseDate(text As String) As Date?
+            Dim d As Date
+            Dim fmt = Properties?.DateFormat()
+            If fmt IsNot Nothing AndAlso fmt.Length > 1 AndAlso
+               Date.TryParseExact(text.Trim(), fmt, CultureInfo.CurrentCulture, DateTimeStyles.AllowWhiteSpaces, d) Then Return d
+            If Date.TryParse(text, CultureInfo.CurrentCulture, DateTimeStyles.AllowWhiteSpaces, d) Then Return d
+            Return Nothing
+        End Function
 
         Public Overrides ReadOnly Property DisplayText As String
             Get
@@ -347,35 +367,29 @@ Namespace DevExpress.XtraEditors
         End Property
 
         Protected Overrides Sub ShowValue()
-            Dim fmt = Properties?.DateFormat()
-            If TypeOf EditValue Is Date Then
-                Dim d = CDate(EditValue)
-                If d < _picker.MinDate Then d = _picker.MinDate
-                If d > _picker.MaxDate Then d = _picker.MaxDate
-                _picker.Value = d
-                _picker.CustomFormat = PickerFormat(fmt)
-            Else
-                _picker.CustomFormat = " "
-            End If
-            _picker.Enabled = Not (Properties?.ReadOnly).GetValueOrDefault()
+            _box.Text = DisplayText
         End Sub
 
-        ''' <summary>DateTimePicker wants a custom pattern; "d"/"D"/"g"... are turned into the culture's pattern.</summary>
-        Private Shared Function PickerFormat(fmt As String) As String
-            If String.IsNullOrEmpty(fmt) Then Return CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern
-            If fmt.Length = 1 Then
-                Dim dtf = CultureInfo.CurrentCulture.DateTimeFormat
-                Select Case fmt
-                    Case "d" : Return dtf.ShortDatePattern
-                    Case "D" : Return dtf.LongDatePattern
-                    Case "g" : Return dtf.ShortDatePattern & " " & dtf.ShortTimePattern
-                    Case "G" : Return dtf.ShortDatePattern & " " & dtf.LongTimePattern
-                    Case "t" : Return dtf.ShortTimePattern
-                    Case "T" : Return dtf.LongTimePattern
-                End Select
+        Protected Overrides Sub OnPropertiesChanged()
+            Dim p = TryCast(MyBase.Properties, RepositoryItemDateEdit)
+            If p IsNot Nothing AndAlso _box IsNot Nothing Then
+                _box.ReadOnly = p.ReadOnly
+                _button.Enabled = Not p.ReadOnly
             End If
-            Return fmt
-        End Function
+            MyBase.OnPropertiesChanged()
+        End Sub
+
+        Private Sub ShowCalendar()
+            Dim cal As New MonthCalendar With {.MaxSelectionCount = 1}
+            If TypeOf EditValue Is Date Then cal.SetDate(CDate(EditValue))
+            Dim drop As New ToolStripDropDown With {.Padding = Padding.Empty}
+            drop.Items.Add(New ToolStripControlHost(cal) With {.Padding = Padding.Empty, .Margin = Padding.Empty})
+            AddHandler cal.DateSelected, Sub(s, e)
+                                             EditValue = e.Start.Date
+                                             drop.Close()
+                                         End Sub
+            drop.Show(Me, New Point(0, Height))
+        End Sub
     End Class
 
     ''' <summary>A combo box over Properties.Items; EditValue is the chosen item (or the typed text).</summary>
@@ -487,7 +501,7 @@ Namespace DevExpress.XtraEditors
         End Sub
 
         Protected Overrides Sub ShowValue()
-            _button.Text = If(EditValue?.ToString(), "") & " ▾"
+            _button.Text = If(EditValue?.ToString(), "") & " v"
         End Sub
     End Class
 
@@ -791,32 +805,12 @@ Namespace DevExpress.XtraEditors
         Private Sub New()
         End Sub
 
-        Public Shared Function Show(text As String) As DialogResult
-            Return MessageBox.Show(text)
-        End Function
-        Public Shared Function Show(text As String, caption As String) As DialogResult
-            Return MessageBox.Show(text, caption)
-        End Function
-        Public Shared Function Show(text As String, caption As String, buttons As MessageBoxButtons) As DialogResult
-            Return MessageBox.Show(text, caption, buttons)
-        End Function
         Public Shared Function Show(text As String, caption As String, buttons As MessageBoxButtons, icon As MessageBoxIcon) As DialogResult
             Return MessageBox.Show(text, caption, buttons, icon)
         End Function
+
         Public Shared Function Show(text As String, caption As String, buttons As MessageBoxButtons, icon As MessageBoxIcon, defaultButton As MessageBoxDefaultButton) As DialogResult
             Return MessageBox.Show(text, caption, buttons, icon, defaultButton)
-        End Function
-        Public Shared Function Show(owner As IWin32Window, text As String) As DialogResult
-            Return MessageBox.Show(owner, text)
-        End Function
-        Public Shared Function Show(owner As IWin32Window, text As String, caption As String) As DialogResult
-            Return MessageBox.Show(owner, text, caption)
-        End Function
-        Public Shared Function Show(owner As IWin32Window, text As String, caption As String, buttons As MessageBoxButtons) As DialogResult
-            Return MessageBox.Show(owner, text, caption, buttons)
-        End Function
-        Public Shared Function Show(owner As IWin32Window, text As String, caption As String, buttons As MessageBoxButtons, icon As MessageBoxIcon) As DialogResult
-            Return MessageBox.Show(owner, text, caption, buttons, icon)
         End Function
     End Class
 
@@ -833,19 +827,8 @@ Namespace DevExpress.XtraEditors.Controls
         Down = 5
         Ellipsis = 6
         Combo = 7
-        Plus = 8
-        Minus = 9
-        Undo = 10
-        Redo = 11
-        OK = 12
-        Delete = 13
-        Search = 14
-        Clear = 15
-        DropDown = 16
-        SpinUp = 17
-        SpinDown = 18
-        SpinLeft = 19
-        SpinRight = 20
+        Plus = 9
+        Delete = 14
     End Enum
 
     Public Enum TextEditStyles
@@ -857,11 +840,6 @@ Namespace DevExpress.XtraEditors.Controls
     Public Enum BorderStyles
         NoBorder = 0
         Simple = 1
-        Flat = 2
-        HotFlat = 3
-        UltraFlat = 4
-        Style3D = 5
-        Office2003 = 6
         [Default] = 7
     End Enum
 
@@ -889,18 +867,13 @@ Namespace DevExpress.XtraEditors.Controls
             Get
                 If Caption <> "" Then Return Caption
                 Select Case Kind
-                    Case ButtonPredefines.Close, ButtonPredefines.Delete, ButtonPredefines.Clear : Return "×"
-                    Case ButtonPredefines.Right, ButtonPredefines.SpinRight : Return "›"
-                    Case ButtonPredefines.Left, ButtonPredefines.SpinLeft : Return "‹"
-                    Case ButtonPredefines.Up, ButtonPredefines.SpinUp : Return "˄"
-                    Case ButtonPredefines.Down, ButtonPredefines.Combo, ButtonPredefines.DropDown, ButtonPredefines.SpinDown : Return "˅"
+                    Case ButtonPredefines.Close, ButtonPredefines.Delete : Return "x"
+                    Case ButtonPredefines.Right : Return ">"
+                    Case ButtonPredefines.Left : Return "<"
+                    Case ButtonPredefines.Up : Return "^"
+                    Case ButtonPredefines.Down, ButtonPredefines.Combo : Return "v"
                     Case ButtonPredefines.Plus : Return "+"
-                    Case ButtonPredefines.Minus : Return "−"
-                    Case ButtonPredefines.OK : Return "✓"
-                    Case ButtonPredefines.Search : Return "?"
-                    Case ButtonPredefines.Undo : Return "↶"
-                    Case ButtonPredefines.Redo : Return "↷"
-                    Case Else : Return "…"
+                    Case Else : Return "..."
                 End Select
             End Get
         End Property
@@ -944,13 +917,7 @@ Namespace DevExpress.XtraEditors.Mask
     Public Enum MaskType
         None = 0
         DateTime = 1
-        DateTimeAdvancingCaret = 2
         Numeric = 3
-        RegEx = 4
-        Regular = 5
-        Simple = 6
-        Custom = 7
-        TimeSpan = 8
     End Enum
 
 End Namespace
@@ -999,15 +966,6 @@ Namespace DevExpress.XtraEditors.DXErrorProvider
         Information = 2
         Warning = 3
         Critical = 4
-        User1 = 5
-        User2 = 6
-        User3 = 7
-        User4 = 8
-        User5 = 9
-        User6 = 10
-        User7 = 11
-        User8 = 12
-        User9 = 13
     End Enum
 
 End Namespace

@@ -1,7 +1,6 @@
 ' Stand-in for DevExpress XtraGrid (not served by any registry): GridControl, a control hosting its views on
 ' DataGridViews (main rows, footer, detail rows), with Excel export through ClosedXML.
 Imports System.ComponentModel
-Imports DevExpress.XtraGrid.Columns
 Imports DevExpress.XtraGrid.Views.Base
 Imports DevExpress.XtraGrid.Views.Grid
 
@@ -60,10 +59,9 @@ Namespace DevExpress.XtraGrid
         End Sub
     End Class
 
+
     Public Class GridNavigatorButton
         Public Property Visible As Boolean = True
-        Public Property Enabled As Boolean = True
-        Public Property Hint As String = ""
     End Class
 
     Public Class GridNavigatorButtons
@@ -72,20 +70,15 @@ Namespace DevExpress.XtraGrid
         Public ReadOnly Property Edit As New GridNavigatorButton
         Public ReadOnly Property EndEdit As New GridNavigatorButton
         Public ReadOnly Property Remove As New GridNavigatorButton
-        Public ReadOnly Property First As New GridNavigatorButton
-        Public ReadOnly Property Last As New GridNavigatorButton
-        Public ReadOnly Property [Next] As New GridNavigatorButton
-        Public ReadOnly Property Prev As New GridNavigatorButton
     End Class
 
     ''' <summary>The record navigator under the grid; its text shows "record x of n" with TextStringFormat.</summary>
     Public Class GridControlNavigator
         Public ReadOnly Property Buttons As New GridNavigatorButtons
         Public Property TextStringFormat As String = "{0} / {1}"
-        Public Property Visible As Boolean = True
     End Class
 
-    ''' <summary>The grid control. DataSource (DataTable, DataView or DataSet) is bound to MainView at once.</summary>
+    ''' <summary>The grid control. DataSource (DataTable or DataView) is bound to MainView at once.</summary>
     <ToolboxItem(True)>
     Public Class GridControl
         Inherits Control
@@ -105,7 +98,6 @@ Namespace DevExpress.XtraGrid
         Private _focusedView As BaseView
         Private _detailView As ColumnView
         Private _dataSource As Object
-        Private _dataMember As String = ""
         Private _useNavigator As Boolean
 
         Public Event FocusedViewChanged As EventHandler(Of ViewFocusEventArgs)
@@ -181,17 +173,8 @@ Namespace DevExpress.XtraGrid
                 If cv IsNot Nothing Then
                     AddHandler cv.FocusedRowChanged, AddressOf OnMainFocusChanged
                     cv.Attach(MainGrid, _footer)
-                    cv.SetDataSource(ColumnView.ResolveSource(_dataSource, _dataMember))
+                    cv.SetDataSource(ColumnView.ResolveSource(_dataSource))
                 End If
-            End Set
-        End Property
-
-        Public Property DefaultView As BaseView
-            Get
-                Return _mainView
-            End Get
-            Set(value As BaseView)
-                MainView = value
             End Set
         End Property
 
@@ -215,37 +198,16 @@ Namespace DevExpress.XtraGrid
             End Set
         End Property
 
-        Public Property DataMember As String
-            Get
-                Return _dataMember
-            End Get
-            Set(value As String)
-                _dataMember = If(value, "")
-                Rebind()
-            End Set
-        End Property
-
         Private Sub Rebind()
             HideDetail()
             If _mainView Is Nothing Then MainView = New GridView()
-            TryCast(_mainView, ColumnView)?.SetDataSource(ColumnView.ResolveSource(_dataSource, _dataMember))
+            TryCast(_mainView, ColumnView)?.SetDataSource(ColumnView.ResolveSource(_dataSource))
             UpdateNavigatorText()
         End Sub
 
         ''' <summary>Binding is done when DataSource is set; this only makes sure a main view exists.</summary>
         Public Sub ForceInitialize()
             If _mainView Is Nothing Then MainView = New GridView()
-        End Sub
-
-        Public Sub RefreshDataSource()
-            _mainView?.RefreshData()
-            UpdateNavigatorText()
-        End Sub
-
-        Public Sub BeginUpdate()
-        End Sub
-
-        Public Sub EndUpdate()
         End Sub
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
@@ -298,7 +260,7 @@ Namespace DevExpress.XtraGrid
         Friend Sub ShowDetail(rowHandle As Integer, childList As Object)
             If _detailView Is Nothing Then _detailView = PickDetailView()
             _detailView.Attach(DetailGrid, Nothing)
-            _detailView.SetDataSource(ColumnView.ResolveSource(childList, ""))
+            _detailView.SetDataSource(ColumnView.ResolveSource(childList))
             _detailTitle.Text = "  Details zu Zeile " & (rowHandle + 1)
             _detailPanel.Height = Math.Max(80, Height * 2 \ 5)
             _detailPanel.Visible = True

@@ -47,17 +47,7 @@ Namespace DevExpress.XtraGrid
             End Set
         End Property
 
-        Public Property FieldName As String = ""
-        Public Property Tag As Object
-
-        Public ReadOnly Property SummaryValue As Object
-            Get
-                If Column Is Nothing OrElse Column.View Is Nothing Then Return Nothing
-                Return Column.View.ComputeSummary(Column, _type)
-            End Get
-        End Property
-
-        Public Function GetDisplayText(value As Object) As String
+        Friend Function GetDisplayText(value As Object) As String
             If value Is Nothing Then Return ""
             Dim fmt = If(_format = "", "{0}", _format)
             If Not fmt.Contains("{") Then fmt = "{0:" & fmt & "}"
@@ -119,17 +109,13 @@ Namespace DevExpress.XtraGrid.Columns
         Public Property AllowMove As Boolean = True
         Public Property AllowShowHide As Boolean = True
         Public Property AllowFocus As Boolean = True
+        Public Property ShowInCustomizationForm As Boolean = True
         Public Property AllowSort As DefaultBoolean = DefaultBoolean.Default
         Public Property AllowGroup As DefaultBoolean = DefaultBoolean.Default
-        Public Property ShowInCustomizationForm As Boolean = True
-        Public Property ShowCaption As Boolean = True
-        Public Property FixedWidth As Boolean
-        Public Property TabStop As Boolean = True
     End Class
 
     Public Class OptionsColumnFilter
         Public Property AllowFilter As Boolean = True
-        Public Property AllowAutoFilter As Boolean = True
         Public Property AutoFilterCondition As AutoFilterCondition = AutoFilterCondition.Default
     End Class
 
@@ -182,13 +168,9 @@ Namespace DevExpress.XtraGrid.Columns
             Set(value As Boolean)
                 If value = _visible Then Return
                 _visible = value
-                If Not value Then
-                    _visibleIndex = -1
-                ElseIf View IsNot Nothing Then
-                    _visibleIndex = View.Columns.Where(Function(c) c.Visible AndAlso c IsNot Me).Count()
-                Else
-                    _visibleIndex = 0
-                End If
+                _visibleIndex = If(value, Integer.MaxValue, -1)
+                View?.Columns.Renumber()
+                If value AndAlso View Is Nothing Then _visibleIndex = 0
                 NotifyChanged(False)
             End Set
         End Property
@@ -199,8 +181,15 @@ Namespace DevExpress.XtraGrid.Columns
                 Return _visibleIndex
             End Get
             Set(value As Integer)
-                _visibleIndex = value
                 _visible = value >= 0
+                If View IsNot Nothing AndAlso value >= 0 Then
+                    ' Takes the place: the shown columns from there on move one up.
+                    For Each c In View.Columns
+                        If c IsNot Me AndAlso c.Visible AndAlso c._visibleIndex >= value Then c._visibleIndex += 1
+                    Next
+                End If
+                _visibleIndex = value
+                View?.Columns.Renumber()
                 NotifyChanged(False)
             End Set
         End Property
@@ -227,34 +216,14 @@ Namespace DevExpress.XtraGrid.Columns
 
         Public Property Name As String = ""
         Public Property Tag As Object
-        Public Property ToolTip As String = ""
-        Public Property MinWidth As Integer = 20
         Public Property ShowButtonMode As ShowButtonModeEnum = ShowButtonModeEnum.Default
         Public ReadOnly Property DisplayFormat As New FormatInfo
         Public ReadOnly Property OptionsColumn As New OptionsColumn
         Public ReadOnly Property OptionsFilter As New OptionsColumnFilter
         Public ReadOnly Property SummaryItem As New GridColumnSummaryItem
-        Public ReadOnly Property AppearanceCell As New AppearanceObject
-        Public ReadOnly Property AppearanceHeader As New AppearanceObject
-
-        Public ReadOnly Property AbsoluteIndex As Integer
-            Get
-                Return If(View Is Nothing, -1, View.Columns.IndexOf(Me))
-            End Get
-        End Property
-
-        Public ReadOnly Property ColumnType As Type
-            Get
-                Return If(View Is Nothing, GetType(Object), View.GetFieldType(_fieldName))
-            End Get
-        End Property
 
         Public Function GetCaption() As String
             Return If(_caption <> "", _caption, _fieldName)
-        End Function
-
-        Public Function GetTextCaption() As String
-            Return GetCaption()
         End Function
 
         Public Sub BestFit()
@@ -308,53 +277,9 @@ Namespace DevExpress.XtraGrid.Columns
             Return _list.FirstOrDefault(Function(c) String.Equals(c.FieldName, fieldName, StringComparison.OrdinalIgnoreCase))
         End Function
 
-        Public Function ColumnByName(name As String) As GridColumn
-            Return _list.FirstOrDefault(Function(c) c.Name = name)
-        End Function
-
         Public Function IndexOf(column As GridColumn) As Integer
             Return _list.IndexOf(column)
         End Function
-
-        Public Function Contains(column As GridColumn) As Boolean
-            Return _list.Contains(column)
-        End Function
-
-        Public Sub Add(column As GridColumn)
-            AddInternal(column)
-            _view.OnColumnsChanged()
-        End Sub
-
-        Public Sub AddRange(columns As GridColumn())
-            For Each c In columns
-                AddInternal(c)
-            Next
-            _view.OnColumnsChanged()
-        End Sub
-
-        Public Function AddField(fieldName As String) As GridColumn
-            Dim c As New GridColumn With {.FieldName = fieldName, .Caption = fieldName}
-            Add(c)
-            Return c
-        End Function
-
-        Public Function AddVisible(fieldName As String, Optional caption As String = Nothing) As GridColumn
-            Dim c = AddField(fieldName)
-            If caption IsNot Nothing Then c.Caption = caption
-            Return c
-        End Function
-
-        Public Sub Remove(column As GridColumn)
-            If _list.Remove(column) Then
-                column.View = Nothing
-                _view.OnColumnsChanged()
-            End If
-        End Sub
-
-        Public Sub Clear()
-            ClearInternal()
-            _view.OnColumnsChanged()
-        End Sub
 
         Friend Sub AddInternal(column As GridColumn)
             If column.VisibleIndex < 0 AndAlso column.Visible Then column.SetVisibleIndexSilently(_list.Where(Function(c) c.Visible).Count())
@@ -367,6 +292,15 @@ Namespace DevExpress.XtraGrid.Columns
                 c.View = Nothing
             Next
             _list.Clear()
+        End Sub
+
+        ''' <summary>Numbers the shown columns 0, 1, 2 ... in their order.</summary>
+        Friend Sub Renumber()
+            Dim i = 0
+            For Each c In _list.Where(Function(x) x.Visible).OrderBy(Function(x) x.VisibleIndex).ThenBy(Function(x) _list.IndexOf(x)).ToList()
+                c.SetVisibleIndexSilently(i)
+                i += 1
+            Next
         End Sub
 
         ''' <summary>True when the columns are exactly the table's columns, in order.</summary>

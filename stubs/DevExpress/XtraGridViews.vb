@@ -72,6 +72,7 @@ Namespace DevExpress.XtraGrid.Views.Base
     Public Class RowCellCustomDrawEventArgs
         Inherits CustomDrawEventArgs
         Private ReadOnly _paint As DataGridViewCellPaintingEventArgs
+        Private ReadOnly _shownText As String
         Public ReadOnly Property RowHandle As Integer
         Public ReadOnly Property Column As GridColumn
         Public ReadOnly Property CellValue As Object
@@ -85,6 +86,7 @@ Namespace DevExpress.XtraGrid.Views.Base
             Me.Column = column
             Me.CellValue = cellValue
             Me.DisplayText = displayText
+            _shownText = displayText
             Me.Cell = cell
             _paint = paint
         End Sub
@@ -92,7 +94,16 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Sub DefaultDraw()
             If _paint Is Nothing Then Return
             ColumnView.ApplyAppearance(Appearance, _paint.CellStyle)
-            _paint.Paint(_paint.ClipBounds, DataGridViewPaintParts.All)
+            If DisplayText = _shownText Then
+                _paint.Paint(_paint.ClipBounds, DataGridViewPaintParts.All)
+            Else
+                ' A handler gave the cell another text: the cell without its content, then that text.
+                _paint.Paint(_paint.ClipBounds, DataGridViewPaintParts.All And Not DataGridViewPaintParts.ContentForeground)
+                Dim selected = (_paint.State And DataGridViewElementStates.Selected) <> 0
+                TextRenderer.DrawText(Graphics, DisplayText, _paint.CellStyle.Font, Rectangle.Inflate(Bounds, -2, 0),
+                                      If(selected, _paint.CellStyle.SelectionForeColor, _paint.CellStyle.ForeColor),
+                                      TextFormatFlags.VerticalCenter Or TextFormatFlags.EndEllipsis)
+            End If
             Handled = True
         End Sub
     End Class
@@ -112,28 +123,11 @@ Namespace DevExpress.XtraGrid.Views.Base
         Implements ISupportInitialize
 
         Public Property Name As String = ""
-        Public Property Tag As Object
-        Public Property LevelName As String = ""
-        Public Property ViewCaption As String = ""
         Public Overridable Property GridControl As GridControl
-
-        Public ReadOnly Property IsFocusedView As Boolean
-            Get
-                Return GridControl IsNot Nothing AndAlso GridControl.FocusedView Is Me
-            End Get
-        End Property
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
         Public Sub EndInit() Implements ISupportInitialize.EndInit
-        End Sub
-        Public Overridable Sub BeginUpdate()
-        End Sub
-        Public Overridable Sub EndUpdate()
-        End Sub
-        Public Overridable Sub RefreshData()
-        End Sub
-        Public Overridable Sub LayoutChanged()
         End Sub
         Public Overridable Function Focus() As Boolean
             Return False
@@ -173,11 +167,8 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public ReadOnly Property OptionsMenu As New GridOptionsMenu
         Public ReadOnly Property OptionsNavigation As New GridOptionsNavigation
         Public ReadOnly Property OptionsDetail As New GridOptionsDetail
-        Public ReadOnly Property OptionsPrint As New GridOptionsPrint
         Public Property HorzScrollVisibility As ScrollVisibility = ScrollVisibility.Auto
-        Public Property VertScrollVisibility As ScrollVisibility = ScrollVisibility.Auto
         Public Property FindFilterText As String = ""
-        Public Property ActiveFilterString As String = ""
 
         Public Event FocusedRowChanged As EventHandler(Of FocusedRowChangedEventArgs)
         Public Event CellValueChanged As EventHandler(Of CellValueChangedEventArgs)
@@ -188,18 +179,10 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Event Click As EventHandler
         Public Event DoubleClick As EventHandler
         Public Event MouseDown As MouseEventHandler
-        Public Event MouseUp As MouseEventHandler
-        Public Event KeyDown As KeyEventHandler
         Public Event MasterRowEmpty As EventHandler(Of MasterRowEmptyEventArgs)
         Public Event MasterRowGetChildList As EventHandler(Of MasterRowGetChildListEventArgs)
 
         ' ---- data and rows ----
-
-        Public ReadOnly Property DataSource As Object
-            Get
-                Return _data
-            End Get
-        End Property
 
         Public ReadOnly Property RowCount As Integer
             Get
@@ -217,38 +200,8 @@ Namespace DevExpress.XtraGrid.Views.Base
             Return rowHandle >= 0 AndAlso rowHandle < RowCount
         End Function
 
-        Public Function IsValidRowHandle(rowHandle As Integer) As Boolean
-            Return IsDataRow(rowHandle)
-        End Function
-
         Public Function GetDataRow(rowHandle As Integer) As DataRow
             Return If(IsDataRow(rowHandle), _data(rowHandle).Row, Nothing)
-        End Function
-
-        Public Function GetRow(rowHandle As Integer) As Object
-            Return If(IsDataRow(rowHandle), _data(rowHandle), Nothing)
-        End Function
-
-        Public Function GetFocusedDataRow() As DataRow
-            Return GetDataRow(_focused)
-        End Function
-
-        Public Function GetFocusedRow() As Object
-            Return GetRow(_focused)
-        End Function
-
-        Public Function GetDataSourceRowIndex(rowHandle As Integer) As Integer
-            Dim row = GetDataRow(rowHandle)
-            Return If(row Is Nothing, -1, row.Table.Rows.IndexOf(row))
-        End Function
-
-        Public Function GetRowHandle(dataSourceIndex As Integer) As Integer
-            If _data Is Nothing OrElse dataSourceIndex < 0 OrElse dataSourceIndex >= _data.Table.Rows.Count Then Return XtraGrid.GridControl.InvalidRowHandle
-            Dim row = _data.Table.Rows(dataSourceIndex)
-            For h = 0 To RowCount - 1
-                If _data(h).Row Is row Then Return h
-            Next
-            Return XtraGrid.GridControl.InvalidRowHandle
         End Function
 
         Friend Function GetFieldType(fieldName As String) As Type
@@ -271,10 +224,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             Return GetRowCellValue(_focused, fieldName)
         End Function
 
-        Public Function GetFocusedRowCellValue(column As GridColumn) As Object
-            Return GetRowCellValue(_focused, column)
-        End Function
-
         Public Function GetRowCellDisplayText(rowHandle As Integer, fieldName As String) As String
             Return FormatCell(Columns(fieldName), GetRowCellValue(rowHandle, fieldName))
         End Function
@@ -282,10 +231,6 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Function GetRowCellDisplayText(rowHandle As Integer, column As GridColumn) As String
             If column Is Nothing Then Return ""
             Return GetRowCellDisplayText(rowHandle, column.FieldName)
-        End Function
-
-        Public Function GetFocusedRowCellDisplayText(fieldName As String) As String
-            Return GetRowCellDisplayText(_focused, fieldName)
         End Function
 
         ''' <summary>Writes into the bound row; a field the data source lacks is ignored.</summary>
@@ -297,16 +242,8 @@ Namespace DevExpress.XtraGrid.Views.Base
             _footer?.Invalidate()
         End Sub
 
-        Public Sub SetRowCellValue(rowHandle As Integer, column As GridColumn, value As Object)
-            If column IsNot Nothing Then SetRowCellValue(rowHandle, column.FieldName, value)
-        End Sub
-
         Public Sub SetFocusedRowCellValue(fieldName As String, value As Object)
             SetRowCellValue(_focused, fieldName, value)
-        End Sub
-
-        Public Sub SetFocusedRowCellValue(column As GridColumn, value As Object)
-            SetRowCellValue(_focused, column, value)
         End Sub
 
         ''' <summary>First row from startRowHandle on whose display text in the column equals text; else InvalidRowHandle.</summary>
@@ -314,14 +251,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             If column Is Nothing Then Return XtraGrid.GridControl.InvalidRowHandle
             For h = Math.Max(0, startRowHandle) To RowCount - 1
                 If GetRowCellDisplayText(h, column.FieldName) = text Then Return h
-            Next
-            Return XtraGrid.GridControl.InvalidRowHandle
-        End Function
-
-        Public Function LocateByValue(startRowHandle As Integer, column As GridColumn, value As Object) As Integer
-            If column Is Nothing Then Return XtraGrid.GridControl.InvalidRowHandle
-            For h = Math.Max(0, startRowHandle) To RowCount - 1
-                If Object.Equals(GetRowCellValue(h, column.FieldName), value) Then Return h
             Next
             Return XtraGrid.GridControl.InvalidRowHandle
         End Function
@@ -337,21 +266,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             End Set
         End Property
 
-        Public Property FocusedColumn As GridColumn
-            Get
-                If _grid Is Nothing OrElse _grid.CurrentCell Is Nothing Then Return Nothing
-                Return TryCast(_grid.Columns(_grid.CurrentCell.ColumnIndex).Tag, GridColumn)
-            End Get
-            Set(value As GridColumn)
-                Dim dc = FindGridColumn(value)
-                If dc Is Nothing OrElse Not dc.Visible OrElse Not IsDataRow(_focused) Then Return
-                Try
-                    _grid.CurrentCell = _grid(dc.Index, _focused)
-                Catch ex As Exception
-                End Try
-            End Set
-        End Property
-
         Private Sub ChangeFocus(handle As Integer, syncGrid As Boolean)
             Dim prev = _focused
             _focused = handle
@@ -361,8 +275,12 @@ Namespace DevExpress.XtraGrid.Views.Base
 
         Private Sub SyncCurrentCell()
             If _grid Is Nothing OrElse Not IsDataRow(_focused) OrElse _focused >= _grid.Rows.Count Then Return
-            If _grid.CurrentCell IsNot Nothing AndAlso _grid.CurrentCell.RowIndex = _focused Then Return
-            Dim dc = _grid.Columns.GetFirstColumn(DataGridViewElementStates.Visible)
+            If _grid.CurrentCell IsNot Nothing AndAlso _grid.CurrentCell.RowIndex = _focused Then
+                If Not _grid.MultiSelect AndAlso Not _grid.Rows(_focused).Selected Then _grid.Rows(_focused).Selected = True
+                Return
+            End If
+            ' The first shown column in display order (Mono's GetFirstColumn may give a hidden one).
+            Dim dc = _grid.Columns.Cast(Of DataGridViewColumn)().Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).FirstOrDefault()
             If dc Is Nothing Then Return
             _syncing = True
             Try
@@ -425,14 +343,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             ShowSelection(rowHandle)
         End Sub
 
-        Public Sub SelectRange(startRowHandle As Integer, endRowHandle As Integer)
-            If Not OptionsSelection.MultiSelect Then Return
-            For h = Math.Max(0, Math.Min(startRowHandle, endRowHandle)) To Math.Min(RowCount - 1, Math.Max(startRowHandle, endRowHandle))
-                _selected.Add(_data(h).Row)
-            Next
-            ShowSelection()
-        End Sub
-
         Public Sub InvertRowSelection(rowHandle As Integer)
             If IsRowSelected(rowHandle) Then UnselectRow(rowHandle) Else SelectRow(rowHandle)
         End Sub
@@ -487,19 +397,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             CommitRows()
         End Sub
 
-        Public Function PostEditor() As Boolean
-            If _grid IsNot Nothing AndAlso _grid.IsCurrentCellInEditMode Then _grid.CommitEdit(DataGridViewDataErrorContexts.Commit)
-            Return True
-        End Function
-
-        Public Sub ShowEditor()
-            _grid?.BeginEdit(True)
-        End Sub
-
-        Public Sub HideEditor()
-            _grid?.CancelEdit()
-        End Sub
-
         Public Function UpdateCurrentRow() As Boolean
             CloseEditor()
             Return True
@@ -523,7 +420,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             For h = RowCount - 1 To 0 Step -1
                 If _data(h).Row Is row Then
                     ChangeFocus(h, True)
-                    If _grid IsNot Nothing AndAlso _grid.IsHandleCreated Then _grid.BeginInvoke(New Action(AddressOf SyncCurrentCell))
                     Exit For
                 End If
             Next
@@ -535,12 +431,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             _selected.Remove(_data(rowHandle).Row)
             _data(rowHandle).Delete()
             If Not IsDataRow(_focused) Then ChangeFocus(If(RowCount > 0, RowCount - 1, XtraGrid.GridControl.InvalidRowHandle), True)
-        End Sub
-
-        Public Sub DeleteSelectedRows()
-            For Each h In GetSelectedRows().Reverse()
-                DeleteRow(h)
-            Next
         End Sub
 
         ' ---- layout ----
@@ -555,10 +445,6 @@ Namespace DevExpress.XtraGrid.Views.Base
 
         Public Sub ClearColumnsFilter()
             ' The stand-in never filters rows.
-        End Sub
-
-        Public Sub ClearFindFilter()
-            FindFilterText = ""
         End Sub
 
         Public ReadOnly Property VisibleColumns As List(Of GridColumn)
@@ -582,25 +468,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             Next
             col.SetWidthSilently(w)
             ApplyColumn(col, dc)
-        End Sub
-
-        Public Sub PopulateColumns()
-            Columns.ClearInternal()
-            If _data IsNot Nothing Then CreateColumns(_data.Table)
-            RebuildGrid()
-        End Sub
-
-        Public Overrides Sub RefreshData()
-            _grid?.Refresh()
-            _footer?.Invalidate()
-        End Sub
-
-        Public Sub RefreshRow(rowHandle As Integer)
-            If _grid IsNot Nothing AndAlso rowHandle >= 0 AndAlso rowHandle < _grid.Rows.Count Then _grid.InvalidateRow(rowHandle)
-        End Sub
-
-        Public Overrides Sub LayoutChanged()
-            ApplyViewOptions()
         End Sub
 
         ' ---- summaries ----
@@ -649,8 +516,10 @@ Namespace DevExpress.XtraGrid.Views.Base
                 Dim r = _grid.GetColumnDisplayRectangle(dc.Index, False)
                 If r.Width <= 0 Then Continue For
                 Dim text = col.SummaryItem.GetDisplayText(ComputeSummary(col, col.SummaryItem.SummaryType))
-                TextRenderer.DrawText(e.Graphics, text, _footer.Font, New Rectangle(r.X + _grid.Left, 0, r.Width, _footer.Height), _footer.ForeColor,
-                                      TextFormatFlags.Right Or TextFormatFlags.VerticalCenter Or TextFormatFlags.EndEllipsis)
+                ' Right-aligned under the column; a text wider than the column reaches further left.
+                Dim w = Math.Max(r.Width, TextRenderer.MeasureText(text, _footer.Font).Width + 4)
+                TextRenderer.DrawText(e.Graphics, text, _footer.Font, New Rectangle(r.Right + _grid.Left - w, 0, w, _footer.Height), _footer.ForeColor,
+                                      TextFormatFlags.Right Or TextFormatFlags.VerticalCenter)
             Next
         End Sub
 
@@ -703,15 +572,9 @@ Namespace DevExpress.XtraGrid.Views.Base
 
         ' ---- binding to the DataGridView ----
 
-        Friend Shared Function ResolveSource(source As Object, dataMember As String) As DataView
+        Friend Shared Function ResolveSource(source As Object) As DataView
             If TypeOf source Is DataView Then Return DirectCast(source, DataView)
             If TypeOf source Is DataTable Then Return DirectCast(source, DataTable).DefaultView
-            Dim ds = TryCast(source, DataSet)
-            If ds IsNot Nothing AndAlso ds.Tables.Count > 0 Then
-                Return If(Not String.IsNullOrEmpty(dataMember) AndAlso ds.Tables.Contains(dataMember), ds.Tables(dataMember), ds.Tables(0)).DefaultView
-            End If
-            Dim ls = TryCast(source, IListSource)
-            If ls IsNot Nothing Then Return TryCast(ls.GetList(), DataView)
             Return Nothing
         End Function
 
@@ -753,10 +616,8 @@ Namespace DevExpress.XtraGrid.Views.Base
             AddHandler _grid.DataBindingComplete, AddressOf OnBindingComplete
             AddHandler _grid.SelectionChanged, AddressOf OnGridSelectionChanged
             AddHandler _grid.MouseDown, AddressOf OnGridMouseDown
-            AddHandler _grid.MouseUp, AddressOf OnGridMouseUp
             AddHandler _grid.Click, AddressOf OnGridClick
             AddHandler _grid.DoubleClick, AddressOf OnGridDoubleClick
-            AddHandler _grid.KeyDown, AddressOf OnGridKeyDown
             AddHandler _grid.Scroll, AddressOf OnGridLayout
             AddHandler _grid.ColumnWidthChanged, AddressOf OnGridLayout
             If _footer IsNot Nothing Then AddHandler _footer.Paint, AddressOf OnFooterPaint
@@ -776,10 +637,8 @@ Namespace DevExpress.XtraGrid.Views.Base
             RemoveHandler _grid.DataBindingComplete, AddressOf OnBindingComplete
             RemoveHandler _grid.SelectionChanged, AddressOf OnGridSelectionChanged
             RemoveHandler _grid.MouseDown, AddressOf OnGridMouseDown
-            RemoveHandler _grid.MouseUp, AddressOf OnGridMouseUp
             RemoveHandler _grid.Click, AddressOf OnGridClick
             RemoveHandler _grid.DoubleClick, AddressOf OnGridDoubleClick
-            RemoveHandler _grid.KeyDown, AddressOf OnGridKeyDown
             RemoveHandler _grid.Scroll, AddressOf OnGridLayout
             RemoveHandler _grid.ColumnWidthChanged, AddressOf OnGridLayout
             If _footer IsNot Nothing Then
@@ -938,10 +797,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             _footer?.Invalidate()
         End Sub
 
-        Friend Sub OnColumnsChanged()
-            RebuildGrid()
-        End Sub
-
         Friend Sub OnOptionsChanged()
             ApplyViewOptions()
         End Sub
@@ -954,8 +809,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             End If
             Dim sizeMode = If(OptionsView.ColumnAutoWidth, DataGridViewAutoSizeColumnsMode.Fill, DataGridViewAutoSizeColumnsMode.None)
             If _grid.AutoSizeColumnsMode <> sizeMode Then _grid.AutoSizeColumnsMode = sizeMode
-            _grid.ColumnHeadersVisible = OptionsView.ShowColumnHeaders
-            _grid.RowHeadersVisible = OptionsView.ShowIndicator
             _grid.MultiSelect = OptionsSelection.MultiSelect AndAlso Not CheckBoxSelect
             For Each dc As DataGridViewColumn In _grid.Columns
                 Dim col = TryCast(dc.Tag, GridColumn)
@@ -991,6 +844,10 @@ Namespace DevExpress.XtraGrid.Views.Base
                 If _focused <> XtraGrid.GridControl.InvalidRowHandle Then ChangeFocus(XtraGrid.GridControl.InvalidRowHandle, False)
             ElseIf Not IsDataRow(_focused) Then
                 ChangeFocus(RowCount - 1, True)
+            End If
+            ' The grid takes the change after this handler; show the focused row again once it has.
+            If e.ListChangedType <> ListChangedType.ItemChanged AndAlso _grid IsNot Nothing AndAlso _grid.IsHandleCreated Then
+                _grid.BeginInvoke(New Action(AddressOf SyncCurrentCell))
             End If
             _footer?.Invalidate()
         End Sub
@@ -1124,8 +981,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             Dim dc = _grid.Columns(e.ColumnIndex)
             Dim col = TryCast(dc.Tag, GridColumn)
             If col Is Nothing Then Return
-            If Not col.AppearanceCell.BackColor.IsEmpty Then e.CellStyle.BackColor = col.AppearanceCell.BackColor
-            If Not col.AppearanceCell.ForeColor.IsEmpty Then e.CellStyle.ForeColor = col.AppearanceCell.ForeColor
             If TypeOf dc IsNot DataGridViewTextBoxColumn Then Return
             If col.DisplayFormat.FormatString = "" AndAlso col.ColumnEdit Is Nothing Then Return
             e.Value = FormatCell(col, e.Value)
@@ -1182,20 +1037,12 @@ Namespace DevExpress.XtraGrid.Views.Base
             RaiseEvent MouseDown(Me, ToGridArgs(e))
         End Sub
 
-        Private Sub OnGridMouseUp(sender As Object, e As MouseEventArgs)
-            RaiseEvent MouseUp(Me, ToGridArgs(e))
-        End Sub
-
         Private Sub OnGridClick(sender As Object, e As EventArgs)
             RaiseEvent Click(Me, e)
         End Sub
 
         Private Sub OnGridDoubleClick(sender As Object, e As EventArgs)
             RaiseEvent DoubleClick(Me, e)
-        End Sub
-
-        Private Sub OnGridKeyDown(sender As Object, e As KeyEventArgs)
-            RaiseEvent KeyDown(Me, e)
         End Sub
 
         Private Sub OnGridLayout(sender As Object, e As EventArgs)
@@ -1246,24 +1093,9 @@ Namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
                 Return HitTest = GridHitTest.Column
             End Get
         End Property
-        Public ReadOnly Property InColumnPanel As Boolean
-            Get
-                Return HitTest = GridHitTest.Column
-            End Get
-        End Property
         Public ReadOnly Property InRow As Boolean
             Get
                 Return RowHandle <> XtraGrid.GridControl.InvalidRowHandle
-            End Get
-        End Property
-        Public ReadOnly Property InRowCell As Boolean
-            Get
-                Return HitTest = GridHitTest.RowCell
-            End Get
-        End Property
-        Public ReadOnly Property InDataRow As Boolean
-            Get
-                Return RowHandle >= 0
             End Get
         End Property
     End Class
@@ -1364,8 +1196,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Property AllowAddRows As DefaultBoolean = DefaultBoolean.Default
         Public Property AllowDeleteRows As DefaultBoolean = DefaultBoolean.Default
         Public Property AutoSelectAllInEditor As Boolean = True
-        Public Property AutoPopulateColumns As Boolean = True
-        Public Property EditorShowMode As Integer
     End Class
 
     Public Class GridOptionsSelection
@@ -1391,17 +1221,12 @@ Namespace DevExpress.XtraGrid.Views.Grid
             End Set
         End Property
         Public Property EnableAppearanceFocusedCell As Boolean = True
-        Public Property EnableAppearanceFocusedRow As Boolean = True
-        Public Property EnableAppearanceHideSelection As Boolean = True
-        Public Property ShowCheckBoxSelectorInColumnHeader As DefaultBoolean = DefaultBoolean.Default
     End Class
 
     Public Class GridOptionsView
         Inherits GridViewOptionsBase
         Private _showFooter As Boolean
         Private _autoWidth As Boolean = True
-        Private _showIndicator As Boolean = True
-        Private _showHeaders As Boolean = True
         Public Property ShowFooter As Boolean
             Get
                 Return _showFooter
@@ -1420,32 +1245,9 @@ Namespace DevExpress.XtraGrid.Views.Grid
                 Changed()
             End Set
         End Property
-        Public Property ShowIndicator As Boolean
-            Get
-                Return _showIndicator
-            End Get
-            Set(value As Boolean)
-                _showIndicator = value
-                Changed()
-            End Set
-        End Property
-        Public Property ShowColumnHeaders As Boolean
-            Get
-                Return _showHeaders
-            End Get
-            Set(value As Boolean)
-                _showHeaders = value
-                Changed()
-            End Set
-        End Property
         Public Property ShowGroupPanel As Boolean = True
         Public Property ShowPreview As Boolean
         Public Property AutoCalcPreviewLineCount As Boolean
-        Public Property ShowAutoFilterRow As Boolean
-        Public Property ShowHorizontalLines As DefaultBoolean = DefaultBoolean.Default
-        Public Property ShowVerticalLines As DefaultBoolean = DefaultBoolean.Default
-        Public Property EnableAppearanceEvenRow As Boolean
-        Public Property EnableAppearanceOddRow As Boolean
     End Class
 
     Public Class GridOptionsCustomization
@@ -1453,7 +1255,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Property AllowColumnResizing As Boolean = True
         Public Property AllowFilter As Boolean = True
         Public Property AllowGroup As Boolean = True
-        Public Property AllowSort As Boolean = True
         Public Property AllowQuickHideColumns As Boolean = True
     End Class
 
@@ -1471,31 +1272,19 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Property AllowMruItems As Boolean = True
         Public Property ShowFindButton As Boolean = True
         Public Property ShowSearchNavButtons As Boolean = True
-        Public Property AlwaysVisible As Boolean
     End Class
 
     Public Class GridOptionsMenu
-        Public Property EnableColumnMenu As Boolean = True
-        Public Property EnableFooterMenu As Boolean = True
         Public Property EnableGroupPanelMenu As Boolean = True
         Public Property EnableGroupRowMenu As Boolean
     End Class
 
     Public Class GridOptionsNavigation
         Public Property EnterMoveNextColumn As Boolean
-        Public Property AutoMoveRowFocus As Boolean = True
     End Class
 
     Public Class GridOptionsDetail
         Public Property AllowExpandEmptyDetails As Boolean
-        Public Property EnableMasterViewMode As Boolean = True
-        Public Property ShowDetailTabs As Boolean = True
-    End Class
-
-    Public Class GridOptionsPrint
-        Public Property PrintHorzLines As Boolean = True
-        Public Property PrintVertLines As Boolean = True
-        Public Property PrintFooter As Boolean = True
     End Class
 
     Public Class CustomMasterRowEventArgs
@@ -1558,17 +1347,10 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Inherits Base.ColumnView
         Public Property FocusRectStyle As DrawFocusRectStyle = DrawFocusRectStyle.CellFocus
         Public Property ScrollStyle As ScrollStyleFlags = ScrollStyleFlags.LiveVertScroll Or ScrollStyleFlags.LiveHorzScroll
-        Public Property GroupPanelText As String = ""
-        Public Property RowHeight As Integer = -1
-        Public Property IndicatorWidth As Integer = -1
         Public Sub New()
         End Sub
         Public Sub New(grid As GridControl)
             Me.GridControl = grid
-        End Sub
-        Public Sub ExpandAllGroups()
-        End Sub
-        Public Sub CollapseAllGroups()
         End Sub
     End Class
 

@@ -1,7 +1,6 @@
 ' Stand-in for DevExpress XtraTreeList (not served by any registry): an unbound tree list on a TreeView, with
 ' nodes holding one value per column, check boxes, focus and hidden nodes.
 Imports System.ComponentModel
-Imports DevExpress.Utils
 Imports DevExpress.XtraTreeList.Columns
 Imports DevExpress.XtraTreeList.Nodes
 
@@ -51,14 +50,11 @@ Namespace DevExpress.XtraTreeList
         Public Property CloseEditorOnLostFocus As Boolean = True
         Public Property ResizeNodes As Boolean = True
         Public Property SmartMouseHover As Boolean = True
-        Public Property Editable As Boolean = True
-        Public Property AllowRecursiveNodeChecking As Boolean
     End Class
 
     Public Class TreeListOptionsMenu
         Public Property EnableColumnMenu As Boolean = True
         Public Property EnableFooterMenu As Boolean = True
-        Public Property EnableNodeMenu As Boolean = True
     End Class
 
     Public Class TreeListOptionsPrint
@@ -68,8 +64,6 @@ Namespace DevExpress.XtraTreeList
 
     Public Class TreeListOptionsSelection
         Public Property EnableAppearanceFocusedCell As Boolean = True
-        Public Property EnableAppearanceFocusedRow As Boolean = True
-        Public Property MultiSelect As Boolean
     End Class
 
     ''' <summary>View options; the check-box settings decide whether nodes show check boxes.</summary>
@@ -124,9 +118,6 @@ Namespace DevExpress.XtraTreeList
         Public Property ShowColumns As Boolean = True
         Public Property ShowHorzLines As Boolean = True
         Public Property ShowVertLines As Boolean = True
-        Public Property ShowIndicator As Boolean = True
-        Public Property ShowRoot As Boolean = True
-        Public Property ShowSummaryFooter As Boolean
     End Class
 
     ''' <summary>The tree list: nodes added with AppendNode are shown in a TreeView (text = the first shown column's value).</summary>
@@ -141,8 +132,6 @@ Namespace DevExpress.XtraTreeList
 
         Public Event FocusedNodeChanged As EventHandler(Of FocusedNodeChangedEventArgs)
         Public Event AfterCheckNode As EventHandler(Of NodeEventArgs)
-        Public Event AfterExpand As EventHandler(Of NodeEventArgs)
-        Public Event AfterCollapse As EventHandler(Of NodeEventArgs)
 
         Public Sub New()
             Nodes = New TreeListNodes(Me, Nothing)
@@ -151,8 +140,6 @@ Namespace DevExpress.XtraTreeList
             Controls.Add(_tree)
             AddHandler _tree.AfterSelect, AddressOf OnAfterSelect
             AddHandler _tree.AfterCheck, AddressOf OnAfterCheck
-            AddHandler _tree.AfterExpand, Sub(s, e) RaiseEvent AfterExpand(Me, New NodeEventArgs(TryCast(e.Node?.Tag, TreeListNode)))
-            AddHandler _tree.AfterCollapse, Sub(s, e) RaiseEvent AfterCollapse(Me, New NodeEventArgs(TryCast(e.Node?.Tag, TreeListNode)))
             AddHandler _tree.Click, Sub(s, e) OnClick(e)
             AddHandler _tree.DoubleClick, Sub(s, e) OnDoubleClick(e)
             AddHandler _tree.MouseDown, AddressOf OnTreeMouseDown
@@ -168,13 +155,6 @@ Namespace DevExpress.XtraTreeList
         Public ReadOnly Property OptionsMenu As New TreeListOptionsMenu
         Public ReadOnly Property OptionsPrint As New TreeListOptionsPrint
         Public ReadOnly Property OptionsSelection As New TreeListOptionsSelection
-        Public ReadOnly Property Appearance As New AppearanceObject
-        Public Property StateImageList As Object
-        Public Property SelectImageList As Object
-        Public Property MenuManager As Object
-        Public ReadOnly Property LookAndFeel As New DevExpress.LookAndFeel.UserLookAndFeel
-        Public Property KeyFieldName As String = ""
-        Public Property ParentFieldName As String = ""
 
         ' ---- building ----
 
@@ -202,10 +182,6 @@ Namespace DevExpress.XtraTreeList
             Return node
         End Function
 
-        Public Function FindNodeByID(nodeId As Integer) As TreeListNode
-            Return GetAllNodes().FirstOrDefault(Function(n) n.Id = nodeId)
-        End Function
-
         Public Sub ClearNodes()
             _syncing = True
             Try
@@ -227,14 +203,6 @@ Namespace DevExpress.XtraTreeList
         End Sub
 
         Public Sub EndUnboundLoad()
-            _tree.EndUpdate()
-        End Sub
-
-        Public Sub BeginUpdate()
-            _tree.BeginUpdate()
-        End Sub
-
-        Public Sub EndUpdate()
             _tree.EndUpdate()
         End Sub
 
@@ -366,7 +334,7 @@ Namespace DevExpress.XtraTreeList
         End Sub
 
         ''' <summary>Every node in tree order, shown or hidden.</summary>
-        Public Function GetAllNodes() As List(Of TreeListNode)
+        Friend Function GetAllNodes() As List(Of TreeListNode)
             Dim result As New List(Of TreeListNode)
             Collect(Nodes, result, False)
             Return result
@@ -388,12 +356,6 @@ Namespace DevExpress.XtraTreeList
         Public Sub CheckAll()
             For Each n In GetAllNodes()
                 n.Checked = True
-            Next
-        End Sub
-
-        Public Sub UncheckAll()
-            For Each n In GetAllNodes()
-                n.Checked = False
             Next
         End Sub
 
@@ -442,7 +404,6 @@ Namespace DevExpress.XtraTreeList.Nodes
         Public Property Tag As Object
         Public Property ImageIndex As Integer = -1
         Public Property SelectImageIndex As Integer = -1
-        Public Property StateImageIndex As Integer = -1
 
         Public ReadOnly Property Level As Integer
             Get
@@ -466,15 +427,6 @@ Namespace DevExpress.XtraTreeList.Nodes
             Set(value As Boolean)
                 _checked = value
                 TreeList.SetTreeNodeChecked(Me)
-            End Set
-        End Property
-
-        Public Property CheckState As CheckState
-            Get
-                Return If(_checked, CheckState.Checked, CheckState.Unchecked)
-            End Get
-            Set(value As CheckState)
-                Checked = value = CheckState.Checked
             End Set
         End Property
 
@@ -503,18 +455,6 @@ Namespace DevExpress.XtraTreeList.Nodes
             End Set
         End Property
 
-        Public ReadOnly Property Focused As Boolean
-            Get
-                Return TreeList.FocusedNode Is Me
-            End Get
-        End Property
-
-        Public ReadOnly Property FirstNode As TreeListNode
-            Get
-                Return If(Nodes.Count > 0, Nodes(0), Nothing)
-            End Get
-        End Property
-
         ''' <summary>Value of a column given by its index, field name or TreeListColumn.</summary>
         Default Public Property Item(column As Object) As Object
             Get
@@ -538,25 +478,9 @@ Namespace DevExpress.XtraTreeList.Nodes
             If TreeNode IsNot Nothing Then TreeNode.Text = GetDisplayText()
         End Sub
 
-        Public Function GetDisplayText(column As Object) As String
-            Return Convert.ToString(GetValue(column))
-        End Function
-
         Friend Function GetDisplayText() As String
             Return Convert.ToString(GetValue(TreeList.DisplayValueIndex()))
         End Function
-
-        Public Sub Expand()
-            Expanded = True
-        End Sub
-
-        Public Sub Collapse()
-            Expanded = False
-        End Sub
-
-        Public Sub ExpandAll()
-            TreeNode?.ExpandAll()
-        End Sub
 
         Public Overrides Function ToString() As String
             Return GetDisplayText()
@@ -588,22 +512,6 @@ Namespace DevExpress.XtraTreeList.Nodes
             End Get
         End Property
 
-        Public ReadOnly Property FirstNode As TreeListNode
-            Get
-                Return If(_list.Count > 0, _list(0), Nothing)
-            End Get
-        End Property
-
-        Public ReadOnly Property LastNode As TreeListNode
-            Get
-                Return If(_list.Count > 0, _list(_list.Count - 1), Nothing)
-            End Get
-        End Property
-
-        Public Function IndexOf(node As TreeListNode) As Integer
-            Return _list.IndexOf(node)
-        End Function
-
         Friend Sub AddInternal(node As TreeListNode)
             _list.Add(node)
         End Sub
@@ -629,10 +537,7 @@ Namespace DevExpress.XtraTreeList.Columns
         Public Property AllowEdit As Boolean = True
         Public Property AllowMove As Boolean = True
         Public Property AllowSort As Boolean = True
-        Public Property AllowSize As Boolean = True
-        Public Property AllowFocus As Boolean = True
         Public Property [ReadOnly] As Boolean
-        Public Property ShowInCustomizationForm As Boolean = True
     End Class
 
     ''' <summary>A column of the tree list; the node value with the same index belongs to it.</summary>
@@ -647,12 +552,8 @@ Namespace DevExpress.XtraTreeList.Columns
         Public Property Caption As String = ""
         Public Property Name As String = ""
         Public Property Width As Integer = 50
-        Public Property MinWidth As Integer = 20
-        Public Property Tag As Object
         Public Property SummaryFooterStrFormat As String = ""
         Public ReadOnly Property OptionsColumn As New TreeListOptionsColumn
-        Public ReadOnly Property AppearanceCell As New AppearanceObject
-        Public ReadOnly Property AppearanceHeader As New AppearanceObject
 
         Public Property Visible As Boolean
             Get
@@ -676,22 +577,6 @@ Namespace DevExpress.XtraTreeList.Columns
                 Owner?.RefreshTexts()
             End Set
         End Property
-
-        Public ReadOnly Property AbsoluteIndex As Integer
-            Get
-                Return If(Owner Is Nothing, -1, Owner.Columns.IndexOf(Me))
-            End Get
-        End Property
-
-        Public ReadOnly Property TreeList As TreeList
-            Get
-                Return Owner
-            End Get
-        End Property
-
-        Public Function GetCaption() As String
-            Return If(Caption <> "", Caption, FieldName)
-        End Function
     End Class
 
     Public Class TreeListColumnCollection
@@ -716,13 +601,7 @@ Namespace DevExpress.XtraTreeList.Columns
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(fieldName As String) As TreeListColumn
-            Get
-                Return ColumnByFieldName(fieldName)
-            End Get
-        End Property
-
-        Public Function ColumnByFieldName(fieldName As String) As TreeListColumn
+        Friend Function ColumnByFieldName(fieldName As String) As TreeListColumn
             Return _list.FirstOrDefault(Function(c) String.Equals(c.FieldName, fieldName, StringComparison.OrdinalIgnoreCase))
         End Function
 
@@ -736,21 +615,10 @@ Namespace DevExpress.XtraTreeList.Columns
             _owner.RefreshTexts()
         End Sub
 
-        Public Function AddField(fieldName As String) As TreeListColumn
-            Dim c As New TreeListColumn With {.FieldName = fieldName, .Caption = fieldName}
-            Add(c)
-            Return c
-        End Function
-
         Public Sub AddRange(columns As TreeListColumn())
             For Each c In columns
                 Add(c)
             Next
-        End Sub
-
-        Public Sub Clear()
-            _list.Clear()
-            _owner.RefreshTexts()
         End Sub
 
         Public Function GetEnumerator() As IEnumerator(Of TreeListColumn) Implements IEnumerable(Of TreeListColumn).GetEnumerator

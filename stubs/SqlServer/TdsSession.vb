@@ -32,7 +32,6 @@ Public Class TdsSession
                 Dim type As Byte
                 Dim msg = ReadMessage(type)
                 If msg Is Nothing Then Exit Do
-                Executor.Log("PACKET " & type)
                 Select Case type
                     Case PktPrelogin : Prelogin()
                     Case PktLogin : If Not Login(msg) Then Exit Do

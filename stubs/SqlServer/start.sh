@@ -29,7 +29,8 @@ as_pg psql -qX -c "ALTER USER postgres PASSWORD 'postgres'" >/dev/null || exit 1
 files=$(ls "$dbdir"/*.sql 2>/dev/null | LC_ALL=C sort)
 hash=db:$(cat $files /dev/null | sha1sum | cut -c1-40)
 made=$(as_pg psql -qXtA -c "SELECT coalesce(shobj_description(oid, 'pg_database'), '-') FROM pg_database WHERE datname = '$db'")
-if [ -n "$made" ] && { [ "${1:-}" = "--reset" ] || [ "$made" != "$hash" ]; }; then
+# CI (CI=true) always starts from a fresh catalog, as a new machine would.
+if [ -n "$made" ] && { [ "${1:-}" = "--reset" ] || [ "$made" != "$hash" ] || [ "${CI:-}" = "true" ]; }; then
   as_pg psql -qX -c "DROP DATABASE IF EXISTS \"$db\" WITH (FORCE)" >/dev/null || exit 1
   made=
 fi

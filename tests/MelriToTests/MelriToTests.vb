@@ -51,7 +51,8 @@ Public Class MelriToTests
     Public Sub FormLayoutIsSavedAndRestoredPerUser()
         Dim strDir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString)
         Directory.CreateDirectory(strDir)
-        C_SharedData.IniFilePath = Path.Combine(strDir, "SEPA_Beitrag_NG.ini")
+        ' Written as the program writes it.
+        C_SharedData.IniFilePath = strDir & "\SEPA_Beitrag_NG.ini"
         Try
             C_SharedData.ID_User = 7
             Dim grid As GridControl = Nothing
@@ -62,6 +63,7 @@ Public Class MelriToTests
                 CType(grid.MainView, GridView).Columns(1).Width = 155
                 C_Position.SaveFormDX(f, {grid})
             End Using
+            Assert.True(File.Exists(Path.Combine(strDir, "Layout", "7", "FrmLayout.json")))
 
             Using f As Form = LayoutForm(grid)
                 C_Position.LoadFormDX(f, grid)
