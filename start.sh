@@ -22,7 +22,9 @@ if [ ! -f "$EXE" ] || [ -n "$(find 0*/src stubs -newer "$EXE" \( -name '*.vb' -o
 fi
 
 # The folders the sample options (090_demo_data.sql) name for the exports.
-mkdir -p /tmp/SEPABeitragNG/{export,sicherung,pdf,fibu,xrech}
+mkdir -p /tmp/SEPABeitragNG/{export,sicherung,pdf,fibu,xrech,outbox}
+# Where the Outlook stand-in (stubs/Outlook) puts the mails it sends, as .eml files.
+export OUTLOOK_OUTBOX="${OUTLOOK_OUTBOX:-/tmp/SEPABeitragNG/outbox}"
 
 export MONO_IOMAP=all
 if [ -n "${DISPLAY:-}" ]; then

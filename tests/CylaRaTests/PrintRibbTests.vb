@@ -18,15 +18,6 @@ Public Class PrintRibbTests
         Return rep
     End Function
 
-    Private Shared Iterator Function FindAll(c As Control) As IEnumerable(Of Control)
-        For Each child As Control In c.Controls
-            Yield child
-            For Each cc In FindAll(child)
-                Yield cc
-            Next
-        Next
-    End Function
-
     ''' <summary>Runs check on the shown window, then closes it, so ShowDialog returns.</summary>
     Private Shared Sub ShowAndClose(frm As Form, check As Action(Of Form))
         Dim tmr As New Timer With {.Interval = 300}

@@ -23,17 +23,6 @@ Public Class CustAddonTests
         Return path
     End Function
 
-    Friend Shared Function PdfText(rep As DevExpress.XtraReports.UI.XtraReport) As String
-        Dim pdf As String = IO.Path.Combine(Dir, Guid.NewGuid().ToString("N") & ".pdf")
-        rep.ExportToPdf(pdf)
-        Dim psi As New ProcessStartInfo("pdftotext", "-layout """ & pdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        Using p As Process = Process.Start(psi)
-            Dim text As String = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Return text
-        End Using
-    End Function
-
     <Fact>
     Public Sub SelectedIdsAndRecordIdReachTheTemplatesQuery()
         Dim path As String = Template("Beitrag_Test.repx",

@@ -17,3 +17,18 @@ Public Class FormatTests
     End Sub
 
 End Class
+
+Public Class GridColumnTests
+
+    <Fact>
+    Public Sub FormattedColumnIsRightAlignedAndPlainOneIsNot()
+        Dim col = c_grid.dgvCol("BETRAG", "Betrag", "N2")
+        Assert.Equal("BETRAG", col.DataPropertyName)
+        Assert.Equal(DataGridViewContentAlignment.MiddleRight, col.DefaultCellStyle.Alignment)
+        Assert.Equal("N2", col.DefaultCellStyle.Format)
+        Dim plain = c_grid.dgvChbCol("AKTIV", "Aktiv", Nothing)
+        Assert.Equal(DataGridViewContentAlignment.NotSet, plain.DefaultCellStyle.Alignment)
+        Assert.Equal("", plain.DefaultCellStyle.Format)
+    End Sub
+
+End Class

@@ -1,11 +1,6 @@
-Imports System.Collections.ObjectModel
 Imports System.Data.SqlClient
 Imports System.IO
-Imports System.Reflection
 Imports System.Text.RegularExpressions
-Imports System.Threading
-Imports SEPA_Beitrag_NG
-Imports WfpDAL
 
 ''' <summary>
 ''' The FiBu exports as they are started from a shell: AppMgr.Main with a connection string and
@@ -47,7 +42,7 @@ Public Class CommandLineExportTests
         Sql("INSERT INTO ADR_KAT (ID_ADR, ID_T_KAT_ADRESS) SELECT A.ID, T.ID FROM ADR A, T_KAT_ADRESS T WHERE A.NUMMER LIKE '700%' AND T.TYP = 'LIEF'")
         Sql("INSERT INTO ADR_BANK (ID_ADR, ID_T_BLZ, IBAN, BEITRAEGE) SELECT A.ID, (SELECT MIN(ID) FROM T_BLZ), 'DE02120300000000202051', 1 FROM ADR A WHERE A.NUMMER = '7002'")
         Sql("UPDATE OPTIONEN SET TEXT_VALUE = @PFAD WHERE PROPERTY_NAME = 'PFAD_FIBU_ADR'", "@PFAD", folder)
-        Dim bic = Convert.ToString(Scalar("SELECT BIC FROM T_BLZ WHERE ID = (SELECT MIN(ID) FROM T_BLZ)"))
+        Dim bic = Convert.ToString(Scalars(connStr, "SELECT BIC FROM T_BLZ WHERE ID = (SELECT MIN(ID) FROM T_BLZ)")(0))
         Dim started = Date.Now
 
         RunMain(connStr, "EXPORT_ADR", "LIEF")
@@ -75,52 +70,12 @@ Public Class CommandLineExportTests
         Assert.Empty(Directory.GetFileSystemEntries(folder))
     End Sub
 
-    ''' <summary>
-    ''' Runs AppMgr.Main with the given command line on a thread of its own (Main reads its arguments
-    ''' from My.Application, one per thread) and waits for it to end. Afterwards the thread frees the
-    ''' single-instance mutex and the shared connection, as the end of a real run's process does.
-    ''' </summary>
+    ''' <summary>Runs AppMgr.Main with the given command line, as a shell does, and waits for it to end.</summary>
     Private Shared Sub RunMain(ParamArray args() As String)
         Dim failure As Exception = Nothing
-        Dim run As New Thread(Sub()
-                                  Try
-                                      FreeMutex(False)
-                                      Dim app = GetType(AppMgr).Assembly.GetType("SEPA_Beitrag_NG.My.MyProject").
-                                          GetProperty("Application", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-                                      app.GetType().GetProperty("InternalCommandLine", BindingFlags.NonPublic Or BindingFlags.Instance).
-                                          SetValue(app, New ReadOnlyCollection(Of String)(args))
-                                      AppMgr.Main(Nothing)
-                                  Catch ex As Exception
-                                      failure = ex
-                                  Finally
-                                      FreeMutex(True)
-                                      C_Data.CloseConnection()
-                                  End Try
-                              End Sub)
-        run.SetApartmentState(ApartmentState.STA)
-        run.IsBackground = True
-        run.Start()
-        Assert.True(run.Join(120000), "the export did not end")
+        Assert.True(MainWindow.StartMain(Sub(ex) failure = ex, args).Join(120000), "the export did not end")
         Assert.Null(failure)
         Assert.Empty(Application.OpenForms.Cast(Of Form))
-    End Sub
-
-    ''' <summary>
-    ''' Frees the mutex Main takes: owned = True releases this thread's hold; False takes over and
-    ''' releases one that an ended thread left behind.
-    ''' </summary>
-    Private Shared Sub FreeMutex(owned As Boolean)
-        ' Application.ProductName as AppMgr gets it under the test host (no entry assembly): Mono reads
-        ' the calling assembly, which has no product attribute, so the namespace of its entry point.
-        Using m As New Mutex(False, GetType(AppMgr).Assembly.EntryPoint.DeclaringType.Namespace)
-            Try
-                If owned OrElse m.WaitOne(0, False) Then m.ReleaseMutex()
-            Catch ex As AbandonedMutexException
-                m.ReleaseMutex()
-            Catch ex As ApplicationException
-                ' not held by this thread
-            End Try
-        End Using
     End Sub
 
     Private Sub Sql(statement As String, ParamArray nameValues() As String)
@@ -132,11 +87,4 @@ Public Class CommandLineExportTests
             cmd.ExecuteNonQuery()
         End Using
     End Sub
-
-    Private Function Scalar(statement As String) As Object
-        Using cn As New SqlConnection(connStr), cmd As New SqlCommand(statement, cn)
-            cn.Open()
-            Return cmd.ExecuteScalar()
-        End Using
-    End Function
 End Class

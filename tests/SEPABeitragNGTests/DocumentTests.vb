@@ -1,10 +1,7 @@
 Imports System.Data.SqlClient
 Imports System.IO
 Imports System.Reflection
-Imports System.Threading
 Imports DevExpress.XtraBars
-Imports DevExpress.XtraGrid.Views.Grid
-Imports SEPA_Beitrag_NG
 
 ''' <summary>
 ''' The fee documents: the template list, the print preview, the PDF export and the layout design, through
@@ -69,7 +66,7 @@ Public Class DocumentTests
             Assert.Contains("Gut Lindenhof GbR", pages(1))
             Assert.Contains("Lindenhof 1", pages(1))
             Assert.DoesNotContain("Huber", pages(1))
-            Assert.Equal(ids.Cast(Of Object), Scalars("SELECT ID_SELECTED FROM ADDON_SELECTED_IDS WHERE ID_ADDON = 20201125 AND ID_USERS = 2 AND ID_ACL = 1 ORDER BY ID_SELECTED"))
+            Assert.Equal(ids.Cast(Of Object), Scalars(connStr, "SELECT ID_SELECTED FROM ADDON_SELECTED_IDS WHERE ID_ADDON = 20201125 AND ID_USERS = 2 AND ID_ACL = 1 ORDER BY ID_SELECTED"))
         End Using
     End Sub
 
@@ -85,21 +82,21 @@ Public Class DocumentTests
             Assert.DoesNotContain("Maier", PdfText(huber))
             Assert.Contains("Maier", PdfText(maier))
             Assert.Equal({pdfDir & "\beitrag_" & jahr & "_9001_m1001_101.pdf", pdfDir & "\beitrag_" & jahr & "_9001_m1002_102.pdf"},
-                         Scalars("SELECT DOC_DIRECTORY + LOWER(DOC_FILENAME) FROM WFP32_DOKUMENTE ORDER BY ID"))
+                         Scalars(connStr, "SELECT DOC_DIRECTORY + LOWER(DOC_FILENAME) FROM WFP32_DOKUMENTE ORDER BY ID"))
 
             ' Stored in the database instead, and handed to the mail procedure.
-            Execute("UPDATE CUST_SEPA_MGBEITRAG SET SEPA_PDF_IN_DB_SPEICHERN = 1, SEPA_MAILVERSAND_VERWENDEN = 1")
+            Execute(connStr, "UPDATE CUST_SEPA_MGBEITRAG SET SEPA_PDF_IN_DB_SPEICHERN = 1, SEPA_MAILVERSAND_VERWENDEN = 1")
             File.Delete(huber)
             ClickAndConfirm(w, "bbiExportPDF")
-            Dim stored = CType(Scalars("SELECT DOKUMENT_FILE FROM WFP32_DOKUMENTE WHERE ID = " & ids(0))(0), Byte())
+            Dim stored = CType(Scalars(connStr, "SELECT DOKUMENT_FILE FROM WFP32_DOKUMENTE WHERE ID = " & ids(0))(0), Byte())
             Assert.Equal(File.ReadAllBytes(huber), stored)
             Assert.Equal({ids(0).ToString & ":Beitrag_" & jahr & "_9001_M1001_101.pdf", ids(1).ToString & ":Beitrag_" & jahr & "_9001_M1002_102.pdf"},
-                         Scalars("SELECT CAST(ID_WFP32_DOKUMENTE AS varchar(10)) + ':' + DOCUMENT FROM MAILVERSAND WHERE IS_EMAIL = 1 ORDER BY ID"))
+                         Scalars(connStr, "SELECT CAST(ID_WFP32_DOKUMENTE AS varchar(10)) + ':' + DOCUMENT FROM MAILVERSAND WHERE IS_EMAIL = 1 ORDER BY ID"))
 
             ' One combined file, named in the save dialog.
-            Execute("UPDATE CUST_SEPA_MGBEITRAG SET SEPA_PDF_EINZEL_PRO_BELEG = 0, SEPA_PDF_IN_DB_SPEICHERN = 0, SEPA_MAILVERSAND_VERWENDEN = 0")
+            Execute(connStr, "UPDATE CUST_SEPA_MGBEITRAG SET SEPA_PDF_EINZEL_PRO_BELEG = 0, SEPA_PDF_IN_DB_SPEICHERN = 0, SEPA_MAILVERSAND_VERWENDEN = 0")
             w.Form.BeginInvoke(New Action(Sub() CType(w.Member("bbiExportPDF"), BarItem).PerformClick()))
-            Dim save = WaitFor(Of Form)(w, Function(f) SaveButton(f) IsNot Nothing)
+            Dim save = w.WaitFor(Of Form)(Function(f) SaveButton(f) IsNot Nothing)
             w.OnUi(Sub() SaveButton(save).PerformClick())
             Confirm(w)
             Dim gesamt = PdfText(Path.Combine(pdfDir, "Beitraege_gesamt_" & jahr & ".pdf")).TrimEnd(ChrW(12)).Split(ChrW(12))
@@ -117,7 +114,7 @@ Public Class DocumentTests
             Dim preview = OpenPreview(w)
             Dim edit = CType(GetType(CylaRa.F_R_PrintRibb).GetField("_bbiEdit", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(preview), BarItem)
             w.OnUi(Sub() edit.PerformClick())
-            Dim designer = WaitFor(Of DevExpress.XtraReports.UserDesigner.XRDesignRibbonForm)(w)
+            Dim designer = w.WaitFor(Of DevExpress.XtraReports.UserDesigner.XRDesignRibbonForm)()
             w.OnUi(Sub()
                        Dim txt = designer.Controls.Find("txtLayout", True)(0)
                        Assert.Contains("Beitragsrechnung [BUCHUNGSJAHR]", txt.Text)
@@ -133,7 +130,7 @@ Public Class DocumentTests
 
             ' From the ribbon's design button.
             w.OnUi(Sub() CType(w.Member("btnDesignReport"), BarItem).PerformClick())
-            designer = WaitFor(Of DevExpress.XtraReports.UserDesigner.XRDesignRibbonForm)(w)
+            designer = w.WaitFor(Of DevExpress.XtraReports.UserDesigner.XRDesignRibbonForm)()
             w.OnUi(Sub()
                        Assert.Contains(vorlage, designer.Text)
                        Assert.Contains("Beitragsbescheid", designer.Controls.Find("txtLayout", True)(0).Text)
@@ -151,31 +148,22 @@ Public Class DocumentTests
         For Each doc In docs
             Dim nummer = doc.Split(","c)(0), art = doc.Split(","c)(1).Trim()
             If Not belege.Contains(nummer) Then belege.Add(nummer)
-            Execute("INSERT INTO WFP32_DOKUMENTE (ID_ADR, ART, ZAHLBETRAG, DOC_NUMMER, BEMERKUNG, BUCHUNGSJAHR, DATUM, DATUM_FALLIG, HEKTAR, MWST_PROZENT) " &
+            Execute(connStr, "INSERT INTO WFP32_DOKUMENTE (ID_ADR, ART, ZAHLBETRAG, DOC_NUMMER, BEMERKUNG, BUCHUNGSJAHR, DATUM, DATUM_FALLIG, HEKTAR, MWST_PROZENT) " &
                     "SELECT ID, @art, 25.00, '" & (100 + belege.Count) & "', @bem, " & jahr & ", @d, @d, 0, 0 FROM ADR WHERE NUMMER = '" & nummer & "'",
                     New SqlParameter("@art", art), New SqlParameter("@bem", art & " für das Jahr " & jahr), New SqlParameter("@d", New Date(jahr, 3, 1)))
         Next
-        Execute("DELETE FROM CUST_SEPA_MGBEITRAG WHERE ID_ACL = 1")
-        Execute("INSERT INTO CUST_SEPA_MGBEITRAG (ID_ACL, SEPA_MGBEITRAG_PDF_EXPORT_PFAD, SEPA_PDF_EINZEL_PRO_BELEG, SEPA_PDF_IN_DB_SPEICHERN, SEPA_MAILVERSAND_VERWENDEN) " &
+        Execute(connStr, "DELETE FROM CUST_SEPA_MGBEITRAG WHERE ID_ACL = 1")
+        Execute(connStr, "INSERT INTO CUST_SEPA_MGBEITRAG (ID_ACL, SEPA_MGBEITRAG_PDF_EXPORT_PFAD, SEPA_PDF_EINZEL_PRO_BELEG, SEPA_PDF_IN_DB_SPEICHERN, SEPA_MAILVERSAND_VERWENDEN) " &
                 "VALUES (1, @p, 1, 0, 0)", New SqlParameter("@p", pdfDir))
-        Dim ids = Scalars("SELECT ID FROM WFP32_DOKUMENTE ORDER BY ID").Select(Function(x) CInt(x)).ToArray()
-        w.OnUi(Sub()
-                   For Each typ As DevExpress.XtraTreeList.Nodes.TreeListNode In CType(w.Member("tlRechJournal"), DevExpress.XtraTreeList.TreeList).Nodes(0).Nodes
-                       typ.Checked = True
-                   Next
-                   GetType(FrmMain).GetMethod("tlRechJournal_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(w.Form, {Nothing, EventArgs.Empty})
-                   Dim gv = CType(w.Member("gvJournal"), GridView)
-                   For h = 0 To gv.RowCount - 1
-                       gv.SelectRow(h)
-                   Next
-               End Sub)
+        Dim ids = Scalars(connStr, "SELECT ID FROM WFP32_DOKUMENTE ORDER BY ID").Select(Function(x) CInt(x)).ToArray()
+        w.ShowJournal(selectAll:=True)
         Return ids
     End Function
 
     ''' <summary>Clicks Druckvorschau and returns the preview window it opens (modal, so the click is posted).</summary>
     Private Function OpenPreview(w As MainWindow) As CylaRa.F_R_PrintRibb
         w.Form.BeginInvoke(New Action(Sub() CType(w.Member("bbiPreview"), BarItem).PerformClick()))
-        Return WaitFor(Of CylaRa.F_R_PrintRibb)(w)
+        Return w.WaitFor(Of CylaRa.F_R_PrintRibb)()
     End Function
 
     ''' <summary>The previewed report's pages as text (written to PDF and read back).</summary>
@@ -193,7 +181,7 @@ Public Class DocumentTests
     End Sub
 
     Private Sub Confirm(w As MainWindow)
-        Dim box = WaitFor(Of Form)(w, Function(f) f.GetType().Name = "MessageBoxForm")
+        Dim box = w.WaitFor(Of Form)(Function(f) f.GetType().Name = "MessageBoxForm")
         w.OnUi(Sub()
                    ' Mono's message box form keeps its text in a field of its own.
                    Assert.Equal("Export beendet!", box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
@@ -209,42 +197,6 @@ Public Class DocumentTests
             If inner IsNot Nothing Then Return inner
         Next
         Return Nothing
-    End Function
-
-    Private Function WaitFor(Of T As Form)(w As MainWindow, Optional match As Func(Of T, Boolean) = Nothing) As T
-        Dim until = Date.Now.AddSeconds(60)
-        Do
-            Dim f = w.OnUi(Function() Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible AndAlso (match Is Nothing OrElse match(x))))
-            If f IsNot Nothing Then Return f
-            Assert.True(Date.Now < until, "no window " & GetType(T).Name & " opened")
-            Thread.Sleep(200)
-        Loop
-    End Function
-
-    Private Shared Function PdfText(file As String) As String
-        Dim psi As New ProcessStartInfo("pdftotext", "-layout """ & file & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True,
-                                                                                   .StandardOutputEncoding = Text.Encoding.UTF8}
-        Using p = Process.Start(psi)
-            Dim text = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Return text
-        End Using
-    End Function
-
-    Private Sub Execute(sql As String, ParamArray pars As SqlParameter())
-        Using cn As New SqlConnection(connStr), cmd As New SqlCommand(sql, cn)
-            cmd.Parameters.AddRange(pars)
-            cn.Open()
-            cmd.ExecuteNonQuery()
-        End Using
-    End Sub
-
-    Private Function Scalars(sql As String) As Object()
-        Dim t As New DataTable()
-        Using da As New SqlDataAdapter(sql, connStr)
-            da.Fill(t)
-        End Using
-        Return t.Rows.Cast(Of DataRow).Select(Function(r) r(0)).ToArray()
     End Function
 
 End Class

@@ -124,8 +124,8 @@ Public Class JournalTests
     <Fact>
     Public Sub AmountIsFixedPlusAreaPartWithVatUnlessGrossAndAtLeastTheMinimum()
         ' Two fee types of their own: "Wegebeitrag" net plus 19 % VAT, "Pflegebeitrag" gross (19 % not added).
-        Sql("INSERT INTO T_BEITRAGTYP (NUMMER, LANG, LDNR) VALUES ('WB', 'Wegebeitrag', 4), ('PB', 'Pflegebeitrag', 5)")
-        Sql("INSERT INTO ADR_BEITRAEGE (ID_ADR, ID_T_BEITRAGTYP, FIXBEITRAG, FLACHE, FLACHENBEIRTRAG, WEITERE, ANGEFANGENE, MIN_BEITRAG) " &
+        Execute(connStr, "INSERT INTO T_BEITRAGTYP (NUMMER, LANG, LDNR) VALUES ('WB', 'Wegebeitrag', 4), ('PB', 'Pflegebeitrag', 5)")
+        Execute(connStr, "INSERT INTO ADR_BEITRAEGE (ID_ADR, ID_T_BEITRAGTYP, FIXBEITRAG, FLACHE, FLACHENBEIRTRAG, WEITERE, ANGEFANGENE, MIN_BEITRAG) " &
             "SELECT A.ID, T.ID, V.FIX, V.FLACHE, V.PRO_HA, V.WEITERE, V.ANGEFANGENE, V.MINIMUM FROM (VALUES " &
             "('1001', 'WB', 10, 10, 2, 1, true, 0), " &      ' above FLACHE, started hectares count: 10 + 3 * 1 + 10 * 2 = 33
             "('1002', 'WB', 10, 10, 2, 1, false, 0), " &     ' within FLACHE: 10 + 3.2 * 2 = 16.40
@@ -135,7 +135,7 @@ Public Class JournalTests
             ") V (NUMMER, TYP, FIX, FLACHE, PRO_HA, WEITERE, ANGEFANGENE, MINIMUM) " &
             "INNER JOIN ADR A ON A.NUMMER = V.NUMMER INNER JOIN T_BEITRAGTYP T ON T.NUMMER = V.TYP")
         Using w As New MainWindow(connStr)
-            Sql("UPDATE T_BEITRAGTYP SET ID_T_MWST = (SELECT ID FROM T_MWST WHERE NUMMER = '19'), BRUTTO = CASE WHEN NUMMER = 'PB' THEN 1 ELSE 0 END WHERE NUMMER IN ('WB', 'PB')")
+            Execute(connStr, "UPDATE T_BEITRAGTYP SET ID_T_MWST = (SELECT ID FROM T_MWST WHERE NUMMER = '19'), BRUTTO = CASE WHEN NUMMER = 'PB' THEN 1 ELSE 0 END WHERE NUMMER IN ('WB', 'PB')")
             Show(w, 2030, "Wegebeitrag", "Pflegebeitrag")
             SetBar(w, "beiErstellenFuerZahlart", "ALLE")
             SetBar(w, "beBelegnummerStart", "1")
@@ -236,7 +236,7 @@ Public Class JournalTests
 
     <Fact>
     Public Sub EditPurposeTextSavesItForTheAclAndItIsThereAfterARestart()
-        Sql("INSERT INTO CUST_SEPA_MGBEITRAG (ID_ACL, SEPA_FBG_ZUORDNUNG_VORHANDEN, SEPA_MGBEITRAG_VERWENDUNGSZWECK) VALUES (1, 1, 'Beitrag %BEMERKUNG%')")
+        Execute(connStr, "INSERT INTO CUST_SEPA_MGBEITRAG (ID_ACL, SEPA_FBG_ZUORDNUNG_VORHANDEN, SEPA_MGBEITRAG_VERWENDUNGSZWECK) VALUES (1, 1, 'Beitrag %BEMERKUNG%')")
         Using w As New MainWindow(connStr)
             Dim state = Function() w.OnUi(Function() $"{CType(w.Member("grpMandantInfo"), Control).Enabled},{CType(w.Member("bbiSpeichern"), BarItem).Enabled},{CType(w.Member("bbiBearbeiten"), BarItem).Enabled}")
             Assert.Equal("False,False,True", state())
@@ -267,8 +267,8 @@ Public Class JournalTests
 
     <Fact>
     Public Sub AclFilterLeavesOutMembersOfAnOrganisationTheUsersAclDoesNotList()
-        Sql("INSERT INTO ACL (ID, BEZEICHNUNG, ID_ACL_0) VALUES (7, 'Nachbarverband', 7)")
-        Sql("UPDATE ADR SET ID_ACL_ORG = 7 WHERE NUMMER = '1002'")
+        Execute(connStr, "INSERT INTO ACL (ID, BEZEICHNUNG, ID_ACL_0) VALUES (7, 'Nachbarverband', 7)")
+        Execute(connStr, "UPDATE ADR SET ID_ACL_ORG = 7 WHERE NUMMER = '1002'")
         Using w As New MainWindow(connStr)
             Doc("1002", "Mitgliedsbeitrag", 2030, 25D, "B0002")
             Show(w, 2030, "Mitgliedsbeitrag")
@@ -364,7 +364,7 @@ Public Class JournalTests
 
     ''' <summary>A fee document of the member with this number (the columns the start adds exist by now).</summary>
     Private Sub Doc(nummer As String, art As String, year As Integer, betrag As Decimal, belegNr As String, Optional paid As Date? = Nothing)
-        Sql("INSERT INTO WFP32_DOKUMENTE (ID_ADR, ART, ZAHLBETRAG, DOC_NUMMER, BEMERKUNG, BUCHUNGSJAHR, DATUM, ZAHLDATUM) " &
+        Execute(connStr, "INSERT INTO WFP32_DOKUMENTE (ID_ADR, ART, ZAHLBETRAG, DOC_NUMMER, BEMERKUNG, BUCHUNGSJAHR, DATUM, ZAHLDATUM) " &
             "SELECT ID, @ART, @BETRAG, @NR, @BEM, @JAHR, @DATUM, @PAID FROM ADR WHERE NUMMER = @NUMMER",
             New SqlParameter("@PAID", If(paid.HasValue, CObj(paid.Value), DBNull.Value)),
             New SqlParameter("@ART", art), New SqlParameter("@BETRAG", betrag), New SqlParameter("@NR", belegNr), New SqlParameter("@BEM", art & " für " & year),
@@ -372,14 +372,6 @@ Public Class JournalTests
     End Sub
 
     Private Const Paid = "SELECT A.NUMMER, CONVERT(varchar(10), D.ZAHLDATUM, 104) FROM WFP32_DOKUMENTE D INNER JOIN ADR A ON A.ID = D.ID_ADR ORDER BY 1"
-
-    Private Sub Sql(statement As String, ParamArray pars() As SqlParameter)
-        Using cn As New SqlConnection(connStr), cmd As New SqlCommand(statement, cn)
-            cmd.Parameters.AddRange(pars)
-            cn.Open()
-            cmd.ExecuteNonQuery()
-        End Using
-    End Sub
 
     Private Function Query(statement As String) As List(Of String)
         Dim result As New List(Of String)

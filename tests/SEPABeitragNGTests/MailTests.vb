@@ -1,10 +1,6 @@
-Imports System.Collections.Concurrent
-Imports System.Collections.ObjectModel
 Imports System.Data.SqlClient
 Imports System.IO
 Imports System.Reflection
-Imports System.Threading
-Imports SEPA_Beitrag_NG
 
 ''' <summary>
 ''' J16: the documents selected in the journal mailed through Outlook's stand-in (stubs/Outlook), whose
@@ -59,22 +55,17 @@ Public Class MailTests
 End Class
 
 ''' <summary>
-''' The program started as its users start it (AppMgr.Main with connection string, user 2, ACL 1) on a
-''' catalog of its own, with a mail template, export folders and an outbox; message boxes are answered
-''' "Yes"/"OK" and mail windows closed, and their texts kept.
+''' The program started in a MainWindow on a catalog of its own, with a mail template, export folders and an
+''' outbox; the message boxes and mail windows a click shows are answered "Yes"/"OK", and their texts kept.
 ''' </summary>
 Friend Class RunningProgram
     Implements IDisposable
 
     Public ReadOnly ConnStr As String
     Public ReadOnly Folder As String
-    Public ReadOnly Frm As FrmMain
     Public ReadOnly Messages As New List(Of String)
     Public ReadOnly MailWindows As New List(Of String)
-    Private ReadOnly ui As Thread
-    Private failure As Exception
-    Private ReadOnly answering As Thread
-    Private stopAnswering As Boolean
+    Private ReadOnly w As MainWindow
 
     Public Sub New(catalog As String)
         ConnStr = TestCatalog.Create(catalog)
@@ -84,44 +75,7 @@ Friend Class RunningProgram
             Directory.CreateDirectory(Path.Combine(Folder, d))
         Next
         Environment.SetEnvironmentVariable("OUTLOOK_OUTBOX", Path.Combine(Folder, "outbox"))
-
-        ui = New Thread(Sub()
-                            ' Main takes the single-instance mutex and never lets it go; a start before this one
-                            ' (another thread of this test run) leaves it abandoned. Taken here first, Main
-                            ' takes it again on the same thread, and it is released fully when Main ends.
-                            Dim einzeln As New Mutex(False, ProductName())
-                            Try
-                                einzeln.WaitOne(0)
-                            Catch ex As AbandonedMutexException
-                            End Try
-                            Try
-                                Dim app = GetType(AppMgr).Assembly.GetType("SEPA_Beitrag_NG.My.MyProject").
-                                    GetProperty("Application", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-                                app.GetType().GetProperty("InternalCommandLine", BindingFlags.NonPublic Or BindingFlags.Instance).
-                                    SetValue(app, New ReadOnlyCollection(Of String)({ConnStr, "2", "1"}))
-                                AppMgr.Main(Nothing)
-                            Catch ex As Exception
-                                failure = ex
-                            End Try
-                            Try
-                                Do
-                                    einzeln.ReleaseMutex()
-                                Loop
-                            Catch ex As ApplicationException
-                            End Try
-                        End Sub)
-        ui.SetApartmentState(ApartmentState.STA)
-        ui.IsBackground = True
-        ui.Start()
-        Dim until = Date.Now.AddSeconds(120)
-        Do While Frm Is Nothing AndAlso ui.IsAlive AndAlso Date.Now < until
-            Thread.Sleep(200)
-            Frm = Application.OpenForms.OfType(Of FrmMain)().FirstOrDefault(Function(f) f.IsHandleCreated AndAlso f.Visible)
-        Loop
-        Assert.True(Frm IsNot Nothing, "no main window; " & If(failure?.ToString, ""))
-
-        answering = New Thread(AddressOf Answer) With {.IsBackground = True}
-        answering.Start()
+        w = New MainWindow(ConnStr)
 
         Sql("INSERT INTO CUST_SEPA_MGBEITRAG (ID_ACL) SELECT 1 WHERE NOT EXISTS (SELECT ID FROM CUST_SEPA_MGBEITRAG WHERE ID_ACL = 1)")
         Sql("UPDATE CUST_SEPA_MGBEITRAG SET SEPA_MAIL_BETREFF = 'Ihre Beitragsrechnung', " &
@@ -130,31 +84,12 @@ Friend Class RunningProgram
             "SEPA_MGBEITRAG_XRECH_EXPORT_PFAD = '" & Path.Combine(Folder, "xrech") & "' WHERE ID_ACL = 1")
     End Sub
 
-    ''' <summary>Application.ProductName as Main sees it (its own assembly's product, else its namespace).</summary>
-    Private Shared Function ProductName() As String
-        Dim asm = GetType(AppMgr).Assembly
-        Dim attr = asm.GetCustomAttributes(GetType(AssemblyProductAttribute), True).Cast(Of AssemblyProductAttribute)().FirstOrDefault()
-        If attr IsNot Nothing AndAlso attr.Product <> "" Then Return attr.Product
-        Return If(asm.EntryPoint.DeclaringType.Namespace, asm.EntryPoint.DeclaringType.Name)
-    End Function
-
     Public Sub Sql(statement As String, ParamArray pars() As SqlParameter)
-        Using cn As New SqlConnection(ConnStr)
-            cn.Open()
-            Using cmd As New SqlCommand(statement, cn)
-                cmd.Parameters.AddRange(pars)
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
+        Execute(ConnStr, statement, pars)
     End Sub
 
     Public Function Scalar(statement As String) As Object
-        Using cn As New SqlConnection(ConnStr)
-            cn.Open()
-            Using cmd As New SqlCommand(statement, cn)
-                Return cmd.ExecuteScalar()
-            End Using
-        End Using
+        Return Scalars(ConnStr, statement)(0)
     End Function
 
     ''' <summary>
@@ -183,34 +118,30 @@ Friend Class RunningProgram
 
     ''' <summary>Checks every fee type, loads the journal (FBG Oberland, this year) and selects the documents.</summary>
     Public Sub ShowJournalAndSelect(ParamArray ids() As Integer)
-        Frm.Invoke(Sub()
-                       Dim tree = CType(Member("tlRechJournal"), DevExpress.XtraTreeList.TreeList)
-                       For Each n As DevExpress.XtraTreeList.Nodes.TreeListNode In tree.Nodes(0).Nodes
-                           n.Checked = True
-                       Next
-                       tree.FocusedNode = tree.Nodes(0).Nodes(0)
-                       GetType(FrmMain).GetMethod("RefreshGrid", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Frm, {0})
-                       Dim gv = Journal()
-                       gv.ClearSelection()
-                       For i = 0 To gv.RowCount - 1
-                           If ids.Contains(CInt(gv.GetRowCellValue(i, "ID"))) Then gv.SelectRow(i)
-                       Next
-                       Assert.Equal(ids.Length, gv.SelectedRowsCount)
-                   End Sub)
+        Dim gv = w.ShowJournal()
+        w.OnUi(Sub()
+                   gv.ClearSelection()
+                   For i = 0 To gv.RowCount - 1
+                       If ids.Contains(CInt(gv.GetRowCellValue(i, "ID"))) Then gv.SelectRow(i)
+                   Next
+                   Assert.Equal(ids.Length, gv.SelectedRowsCount)
+               End Sub)
     End Sub
 
     Public Function SelectedDocumentIds() As Integer()
-        Dim result As Integer() = Nothing
-        Frm.Invoke(Sub()
-                       Dim gv = Journal()
-                       result = gv.GetSelectedRows().Select(Function(r) CInt(gv.GetRowCellValue(r, "ID"))).ToArray()
-                   End Sub)
-        Return result
+        Return w.OnUi(Function() Journal().GetSelectedRows().Select(Function(r) CInt(Journal().GetRowCellValue(r, "ID"))).ToArray())
     End Function
 
-    ''' <summary>Clicks a ribbon button as the user does (hidden ones too).</summary>
+    ''' <summary>Clicks a ribbon button as the user does (hidden ones too); answers every window it shows with Yes
+    ''' (OK), mail windows into MailWindows, the others into Messages, with all their texts.</summary>
     Public Sub Click(item As String)
-        Frm.Invoke(Sub() CType(Member(item), DevExpress.XtraBars.BarItem).PerformClick())
+        w.OnUiAnswering(Sub() CType(w.Member(item), DevExpress.XtraBars.BarItem).PerformClick(),
+                        Function(f)
+                            Dim texts = AllTexts(f)
+                            If f.GetType().Name = "MailWindow" Then MailWindows.Add(texts) Else Messages.Add(texts)
+                            f.DialogResult = DialogResult.Yes
+                            Return texts
+                        End Function)
     End Sub
 
     ''' <summary>The .eml files in the outbox, by recipient.</summary>
@@ -226,43 +157,8 @@ Friend Class RunningProgram
     End Function
 
     Public Function Journal() As DevExpress.XtraGrid.Views.Grid.GridView
-        Return CType(Member("gvJournal"), DevExpress.XtraGrid.Views.Grid.GridView)
+        Return CType(w.Member("gvJournal"), DevExpress.XtraGrid.Views.Grid.GridView)
     End Function
-
-    Public Function Member(name As String) As Object
-        Return GetType(FrmMain).GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Frm)
-    End Function
-
-    ''' <summary>Answers every message box with Yes (OK) and closes every mail window, keeping their texts.</summary>
-    Private Sub Answer()
-        Dim handled As New HashSet(Of Form)
-        Do Until stopAnswering
-            Thread.Sleep(100)
-            Dim forms As Form()
-            Try
-                forms = Application.OpenForms.Cast(Of Form)().ToArray()
-            Catch ex As InvalidOperationException
-                Continue Do
-            End Try
-            For Each f In forms
-                If f Is Frm OrElse Not f.IsHandleCreated OrElse Not f.Visible OrElse handled.Contains(f) Then Continue For
-                handled.Add(f)
-                f.BeginInvoke(Sub()
-                                  Dim texts = AllTexts(f)
-                                  If f.GetType().Name = "MailWindow" Then
-                                      SyncLock MailWindows
-                                          MailWindows.Add(texts)
-                                      End SyncLock
-                                  Else
-                                      SyncLock Messages
-                                          Messages.Add(texts)
-                                      End SyncLock
-                                  End If
-                                  f.DialogResult = DialogResult.Yes
-                              End Sub)
-            Next
-        Loop
-    End Sub
 
     Private Shared Function AllTexts(f As Form) As String
         Dim parts As New List(Of String) From {f.Text}
@@ -280,10 +176,11 @@ Friend Class RunningProgram
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Frm IsNot Nothing AndAlso Frm.IsHandleCreated Then Frm.BeginInvoke(Sub() Frm.Close())
-        ui.Join(60000)
-        stopAnswering = True
-        Environment.SetEnvironmentVariable("OUTLOOK_OUTBOX", Nothing)
+        Try
+            w.Dispose()
+        Finally
+            Environment.SetEnvironmentVariable("OUTLOOK_OUTBOX", Nothing)
+        End Try
     End Sub
 End Class
 

@@ -4,8 +4,6 @@ Imports System.Reflection
 Imports System.Xml.Linq
 Imports ClosedXML.Excel
 Imports DevExpress.XtraBars
-Imports DevExpress.XtraGrid.Views.Grid
-Imports SEPA_Beitrag_NG
 
 ''' <summary>
 ''' J9 (SEPA Export: pain.008 file, log, payment date, protocol PDF) and J14 (Excel export and print preview of
@@ -29,7 +27,7 @@ Public Class SepaExportTests
         If Directory.Exists(folder) Then Directory.Delete(folder, True)
         Directory.CreateDirectory(exportDir)
         Directory.CreateDirectory(pdfDir)
-        Execute("INSERT INTO CUST_SEPA_MGBEITRAG (ID_ACL, SEPA_MGBEITRAG_EXPORT_PFAD, SEPA_MGBEITRAG_EXPORT_SICHERUNGS_PFAD, SEPA_MGBEITRAG_PDF_EXPORT_PFAD, SEPA_MGBEITRAG_ENCODING, " &
+        Execute(connStr, "INSERT INTO CUST_SEPA_MGBEITRAG (ID_ACL, SEPA_MGBEITRAG_EXPORT_PFAD, SEPA_MGBEITRAG_EXPORT_SICHERUNGS_PFAD, SEPA_MGBEITRAG_PDF_EXPORT_PFAD, SEPA_MGBEITRAG_ENCODING, " &
                 "SEPA_MGBEITRAG_VERWENDUNGSZWECK) VALUES (1, @e, @e, @p, 'UTF-8', 'Beitrag %BEMERKUNG%')", New SqlParameter("@e", exportDir), New SqlParameter("@p", pdfDir))
     End Sub
 
@@ -41,7 +39,7 @@ Public Class SepaExportTests
     Public Sub SepaExportWritesPain008ForTheBankDebitRowsSetsThePaymentDateAndRendersTheProtocol()
         Using w As New MainWindow(connStr)
             Dim ids = {Doc("1001", "Mitgliedsbeitrag", 25D), Doc("1002", "Flächenbeitrag", 10.5D), Doc("1003", "Mitgliedsbeitrag", 40D)}
-            ShowJournalAndSelectAll(w)
+            w.ShowJournal(selectAll:=True)
 
             Dim boxes = Export(w, DialogResult.OK, DialogResult.Yes)
 
@@ -65,7 +63,7 @@ Public Class SepaExportTests
 
             ' The payment date (the due date) is set for the exported documents only.
             Assert.Equal({"15.03." & jahr, "15.03." & jahr, ""},
-                         ids.Select(Function(id) Format(Scalars("SELECT ZAHLDATUM FROM WFP32_DOKUMENTE WHERE ID = " & id)(0))))
+                         ids.Select(Function(id) Format(Scalars(connStr, "SELECT ZAHLDATUM FROM WFP32_DOKUMENTE WHERE ID = " & id)(0))))
             Assert.Empty(Directory.GetFiles(exportDir, "*Logdatei*"))
 
             Dim pdf = PdfText(Directory.GetFiles(pdfDir, "*_SEPAExport_Protokoll.pdf").Single())
@@ -81,10 +79,10 @@ Public Class SepaExportTests
 
     <Fact>
     Public Sub MergingPerMemberAndPurposePlaceholdersWithUmlautsCutAt140()
-        Execute("UPDATE CUST_SEPA_MGBEITRAG SET SEPA_GEBUEHREN_ZUSAMMENFASSEN = 1, SEPA_EXPORT_PROTOKOLL_DEAKTIVIEREN = 1")
+        Execute(connStr, "UPDATE CUST_SEPA_MGBEITRAG SET SEPA_GEBUEHREN_ZUSAMMENFASSEN = 1, SEPA_EXPORT_PROTOKOLL_DEAKTIVIEREN = 1")
         Using w As New MainWindow(connStr)
             Dim ids = {Doc("1001", "Mitgliedsbeitrag", 25D), Doc("1001", "Flächenbeitrag", 29.5D), Doc("1002", "Mitgliedsbeitrag", 25D)}
-            ShowJournalAndSelectAll(w)
+            w.ShowJournal(selectAll:=True)
             w.OnUi(Sub() CType(w.Member("txtVerwendungszweck"), Control).Text = "Beiträge für %VORNAME% %NAME%, %ORT% %UNBEKANNT% " & New String("x"c, 150))
 
             Export(w, DialogResult.OK, DialogResult.No)
@@ -101,24 +99,24 @@ Public Class SepaExportTests
             Assert.DoesNotContain("MandatNr.", ustrd)
 
             ' Answered No: no payment date; the protocol is switched off.
-            Assert.All(ids, Sub(id) Assert.IsType(Of DBNull)(Scalars("SELECT ZAHLDATUM FROM WFP32_DOKUMENTE WHERE ID = " & id)(0)))
+            Assert.All(ids, Sub(id) Assert.IsType(Of DBNull)(Scalars(connStr, "SELECT ZAHLDATUM FROM WFP32_DOKUMENTE WHERE ID = " & id)(0)))
             Assert.Empty(Directory.GetFiles(pdfDir))
         End Using
     End Sub
 
     <Fact>
     Public Sub IbanOfWrongLengthIsLoggedAndASelectionWithoutBankDebitIsRefused()
-        Execute("UPDATE ADR_BANK SET IBAN = 'DE2710077777020929970' WHERE MANDAT_NR = 'M1002'")
-        Execute("UPDATE ADR_BANK SET IBAN = 'AT611904300234573201' WHERE MANDAT_NR = 'M1001'")
+        Execute(connStr, "UPDATE ADR_BANK SET IBAN = 'DE2710077777020929970' WHERE MANDAT_NR = 'M1002'")
+        Execute(connStr, "UPDATE ADR_BANK SET IBAN = 'AT611904300234573201' WHERE MANDAT_NR = 'M1001'")
         Using w As New MainWindow(connStr)
             Doc("1003", "Mitgliedsbeitrag", 40D)
-            ShowJournalAndSelectAll(w)
+            w.ShowJournal(selectAll:=True)
             Assert.Equal({"Es wurden keine passenden Datensätze ausgewählt."}, Export(w, DialogResult.OK))
             Assert.Empty(Directory.GetFiles(exportDir))
 
             Doc("1001", "Mitgliedsbeitrag", 25D)
             Doc("1002", "Mitgliedsbeitrag", 25D)
-            ShowJournalAndSelectAll(w)
+            w.ShowJournal(selectAll:=True)
             Dim boxes = Export(w, DialogResult.OK, DialogResult.No)
 
             Assert.Contains("Es sind beim Export Fehler aufgetreten", boxes(0))
@@ -137,7 +135,7 @@ Public Class SepaExportTests
         Using w As New MainWindow(connStr)
             Doc("1001", "Mitgliedsbeitrag", 25D)
             Doc("1003", "Flächenbeitrag", 83.5D)
-            ShowJournalAndSelectAll(w)
+            w.ShowJournal(selectAll:=True)
 
             Dim boxes = w.OnUiAnswering(Sub() CType(w.Member("bbiExport"), BarItem).PerformClick())
 
@@ -176,28 +174,12 @@ Public Class SepaExportTests
 
     ''' <summary>A fee document of this year for the member (due 15.03.), its purpose text "ART year"; returns its ID.</summary>
     Private Function Doc(member As String, art As String, betrag As Decimal) As Integer
-        Execute("INSERT INTO WFP32_DOKUMENTE (ID_ADR, ART, ZAHLBETRAG, DOC_NUMMER, BEMERKUNG, BUCHUNGSJAHR, DATUM, DATUM_FALLIG, HEKTAR, MWST_PROZENT) " &
+        Execute(connStr, "INSERT INTO WFP32_DOKUMENTE (ID_ADR, ART, ZAHLBETRAG, DOC_NUMMER, BEMERKUNG, BUCHUNGSJAHR, DATUM, DATUM_FALLIG, HEKTAR, MWST_PROZENT) " &
                 "SELECT ID, @art, @betrag, '1', @bem, @jahr, @d, @f, 0, 0 FROM ADR WHERE NUMMER = @nr",
                 New SqlParameter("@art", art), New SqlParameter("@betrag", betrag), New SqlParameter("@bem", art & " " & jahr), New SqlParameter("@jahr", jahr),
                 New SqlParameter("@d", New Date(jahr, 3, 1)), New SqlParameter("@f", New Date(jahr, 3, 15)), New SqlParameter("@nr", member))
-        Return CInt(Scalars("SELECT MAX(ID) FROM WFP32_DOKUMENTE")(0))
+        Return CInt(Scalars(connStr, "SELECT MAX(ID) FROM WFP32_DOKUMENTE")(0))
     End Function
-
-    ''' <summary>Checks every fee type, clicks the tree (the journal of FBG Oberland reloads) and selects every row.</summary>
-    Private Shared Sub ShowJournalAndSelectAll(w As MainWindow)
-        w.OnUi(Sub()
-                   Dim tree = CType(w.Member("tlRechJournal"), DevExpress.XtraTreeList.TreeList)
-                   For Each n As DevExpress.XtraTreeList.Nodes.TreeListNode In tree.Nodes(0).Nodes
-                       n.Checked = True
-                   Next
-                   tree.FocusedNode = tree.Nodes(0).Nodes(0)
-                   GetType(FrmMain).GetMethod("tlRechJournal_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(w.Form, {Nothing, EventArgs.Empty})
-                   Dim gv = CType(w.Member("gvJournal"), GridView)
-                   For h = 0 To gv.RowCount - 1
-                       gv.SelectRow(h)
-                   Next
-               End Sub)
-    End Sub
 
     ''' <summary>Clicks SEPA Export and answers its message boxes in turn; returns their texts.</summary>
     Private Shared Function Export(w As MainWindow, ParamArray answers() As DialogResult) As List(Of String)
@@ -214,31 +196,6 @@ Public Class SepaExportTests
 
     Private Shared Function Format(v As Object) As String
         Return If(IsDBNull(v), "", CDate(v).ToString("dd.MM.yyyy"))
-    End Function
-
-    Private Shared Function PdfText(file As String) As String
-        Dim psi As New ProcessStartInfo("pdftotext", "-layout """ & file & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8}
-        Using p = Process.Start(psi)
-            Dim text = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Return text
-        End Using
-    End Function
-
-    Private Sub Execute(sql As String, ParamArray pars As SqlParameter())
-        Using cn As New SqlConnection(connStr), cmd As New SqlCommand(sql, cn)
-            cmd.Parameters.AddRange(pars)
-            cn.Open()
-            cmd.ExecuteNonQuery()
-        End Using
-    End Sub
-
-    Private Function Scalars(sql As String) As Object()
-        Dim t As New DataTable()
-        Using da As New SqlDataAdapter(sql, connStr)
-            da.Fill(t)
-        End Using
-        Return t.Rows.Cast(Of DataRow).Select(Function(r) r(0)).ToArray()
     End Function
 
 End Class

@@ -99,7 +99,7 @@ Public Class SettingsTests
 
                 ' The protocol template in the design tool.
                 w.OnUi(Sub() M(dlg, "btnDesignExportProtocol").PerformClick())
-                Dim designer = WaitFor(Of DevExpress.XtraReports.UserDesigner.XRDesignRibbonForm)(w)
+                Dim designer = w.WaitFor(Of DevExpress.XtraReports.UserDesigner.XRDesignRibbonForm)()
                 w.OnUi(Sub()
                            Assert.Contains("SEPAExport_Protokoll.repx", designer.Text)
                            designer.Close()
@@ -158,7 +158,7 @@ Public Class SettingsTests
         Using ExecutionContext.SuppressFlow()
             started = w.Form.BeginInvoke(click)
         End Using
-        Dim dlg = WaitFor(Of T)(w)
+        Dim dlg = w.WaitFor(Of T)()
         running(dlg) = started
         Return dlg
     End Function
@@ -171,16 +171,6 @@ Public Class SettingsTests
         Assert.True(running(dlg).AsyncWaitHandle.WaitOne(60000), dlg.Name & " did not close")
         running.Remove(dlg)
     End Sub
-
-    Private Function WaitFor(Of T As Form)(w As MainWindow) As T
-        Dim until = Date.Now.AddSeconds(60)
-        Do
-            Dim f = w.OnUi(Function() Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible))
-            If f IsNot Nothing Then Return f
-            Assert.True(Date.Now < until, "no window " & GetType(T).Name & " opened")
-            Thread.Sleep(200)
-        Loop
-    End Function
 
     ''' <summary>A control or component of a dialog by its name (the designer declares them Friend).</summary>
     Private Shared Function M(dlg As Form, name As String) As Object

@@ -1,3 +1,4 @@
+Imports System.Data.SqlClient
 Imports System.IO
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -31,4 +32,22 @@ Friend Module TestCatalog
             If p.ExitCode <> 0 Then Throw New InvalidOperationException("psql " & psi.Arguments & ": " & err)
         End Using
     End Sub
+
+    ''' <summary>Runs a statement on the catalog.</summary>
+    Friend Sub Execute(connStr As String, sql As String, ParamArray pars As SqlParameter())
+        Using cn As New SqlConnection(connStr), cmd As New SqlCommand(sql, cn)
+            cmd.Parameters.AddRange(pars)
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ''' <summary>The first column of every row the query returns.</summary>
+    Friend Function Scalars(connStr As String, sql As String) As Object()
+        Dim t As New DataTable()
+        Using da As New SqlDataAdapter(sql, connStr)
+            da.Fill(t)
+        End Using
+        Return t.Rows.Cast(Of DataRow).Select(Function(r) r(0)).ToArray()
+    End Function
 End Module

@@ -53,25 +53,4 @@ Public Class PrintXtraTests
         End Using
     End Sub
 
-    Private Shared Iterator Function FindAll(c As Control) As IEnumerable(Of Control)
-        For Each child As Control In c.Controls
-            Yield child
-            For Each cc In FindAll(child)
-                Yield cc
-            Next
-        Next
-    End Function
-
-    Private Shared Function PdfText(rep As XtraReport) As String
-        Dim pdf As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".pdf")
-        rep.ExportToPdf(pdf)
-        Dim psi As New ProcessStartInfo("pdftotext", "-layout """ & pdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        Using p As Process = Process.Start(psi)
-            Dim text As String = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            IO.File.Delete(pdf)
-            Return text
-        End Using
-    End Function
-
 End Class
