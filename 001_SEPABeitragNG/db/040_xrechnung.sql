@@ -3,7 +3,6 @@
 --   FBG with its creditor id, account and e-mail), the buyer (the member, with mandate and IBAN when the
 --   fee is collected by direct debit) and the totals (ZAHLBETRAG is the gross amount);
 -- 'Rechnungspositionen': the fee line; 'RechnungsAbschlage': instalments already paid (fee documents have none).
--- Replaces the first form in 030 (same name and parameters).
 SET check_function_bodies = false;
 
 CREATE OR REPLACE FUNCTION cust_wfp_SEPA_XRECHNUNG_SEL(ID int, TYP varchar) RETURNS SETOF refcursor
