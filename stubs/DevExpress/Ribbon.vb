@@ -64,53 +64,43 @@ Namespace DevExpress.XtraBars.Ribbon
         End Sub
     End Class
 
-    Public Class RibbonPageCollection
-        Inherits System.Collections.ObjectModel.Collection(Of RibbonPage)
-        Private ReadOnly _owner As RibbonControl
-        Friend Sub New(owner As RibbonControl)
-            _owner = owner
+    ''' <summary>The pages of a ribbon or the groups of a page: each change lays the owner out again.</summary>
+    Public Class RibbonLayoutCollection(Of T)
+        Inherits System.Collections.ObjectModel.Collection(Of T)
+        Private ReadOnly _layout As Action
+        Friend Sub New(layout As Action)
+            _layout = layout
         End Sub
-        Public Sub AddRange(pages As RibbonPage())
-            For Each p In pages
-                Add(p)
+        Public Sub AddRange(items As T())
+            For Each it In items
+                Add(it)
             Next
         End Sub
-        Protected Overrides Sub InsertItem(index As Integer, item As RibbonPage)
+        Protected Overrides Sub InsertItem(index As Integer, item As T)
             MyBase.InsertItem(index, item)
-            _owner.LayoutPages()
+            _layout()
         End Sub
         Protected Overrides Sub RemoveItem(index As Integer)
             MyBase.RemoveItem(index)
-            _owner.LayoutPages()
+            _layout()
         End Sub
         Protected Overrides Sub ClearItems()
             MyBase.ClearItems()
-            _owner.LayoutPages()
+            _layout()
+        End Sub
+    End Class
+
+    Public Class RibbonPageCollection
+        Inherits RibbonLayoutCollection(Of RibbonPage)
+        Friend Sub New(owner As RibbonControl)
+            MyBase.New(AddressOf owner.LayoutPages)
         End Sub
     End Class
 
     Public Class RibbonPageGroupCollection
-        Inherits System.Collections.ObjectModel.Collection(Of RibbonPageGroup)
-        Private ReadOnly _owner As RibbonPage
+        Inherits RibbonLayoutCollection(Of RibbonPageGroup)
         Friend Sub New(owner As RibbonPage)
-            _owner = owner
-        End Sub
-        Public Sub AddRange(groups As RibbonPageGroup())
-            For Each g In groups
-                Add(g)
-            Next
-        End Sub
-        Protected Overrides Sub InsertItem(index As Integer, item As RibbonPageGroup)
-            MyBase.InsertItem(index, item)
-            _owner.LayoutGroups()
-        End Sub
-        Protected Overrides Sub RemoveItem(index As Integer)
-            MyBase.RemoveItem(index)
-            _owner.LayoutGroups()
-        End Sub
-        Protected Overrides Sub ClearItems()
-            MyBase.ClearItems()
-            _owner.LayoutGroups()
+            MyBase.New(AddressOf owner.LayoutGroups)
         End Sub
     End Class
 

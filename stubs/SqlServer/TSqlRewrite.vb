@@ -300,12 +300,7 @@ Public Module TSqlRewrite
         res.AddRange(StripSetQualifiers(toks.GetRange(setIdx + 1, fromIdx - setIdx - 1)))
         res.Add(W("FROM"))
         res.AddRange(from)
-        res.Add(W("WHERE __t.ctid = " & hit.Value & ".ctid"))
-        If whereIdx >= 0 Then
-            res.Add(W("AND ("))
-            res.AddRange(toks.GetRange(whereIdx + 1, toks.Count - whereIdx - 1))
-            res.Add(P(")"))
-        End If
+        AddCtidWhere(res, toks, whereIdx, hit.Value)
         Return res
     End Function
 
@@ -333,14 +328,19 @@ Public Module TSqlRewrite
         If hit.Key Is Nothing Then hit = New KeyValuePair(Of String, String)(target, target)
         res.Add(W(hit.Key & " AS __t USING"))
         res.AddRange(from)
-        res.Add(W("WHERE __t.ctid = " & hit.Value & ".ctid"))
+        AddCtidWhere(res, toks, whereIdx, hit.Value)
+        Return res
+    End Function
+
+    ''' <summary>Joins the target (__t) to its row in the FROM list: WHERE __t.ctid = ref.ctid AND (the statement's own condition).</summary>
+    Private Sub AddCtidWhere(res As List(Of Tok), toks As List(Of Tok), whereIdx As Integer, ref As String)
+        res.Add(W("WHERE __t.ctid = " & ref & ".ctid"))
         If whereIdx >= 0 Then
             res.Add(W("AND ("))
             res.AddRange(toks.GetRange(whereIdx + 1, toks.Count - whereIdx - 1))
             res.Add(P(")"))
         End If
-        Return res
-    End Function
+    End Sub
 
     ''' <summary>ALTER TABLE t ADD a type ..., b type ...  →  ALTER TABLE t ADD a pgtype ..., ADD b pgtype ...</summary>
     Private Function RewriteAlter(toks As List(Of Tok)) As List(Of Tok)
