@@ -375,8 +375,12 @@ Partial Public Class FrmMain
         wrt.Close()
         If blnErr = True Then
             MsgBox("Es sind beim Export Fehler aufgetreten. Bitte kontrollieren Sie die Log-Datei. Sie wurde um die aktuellen Fehler ergänzt." & vbCr & "Zur Info: " & vbCr & "Sie können die Logdatei komplett löschen oder leeren und speichern. Sie wird beim Auftreten des nächsten Fehlers wieder erzeugt und ergänzt.")
-            ' The log is opened with its associated application.
-            Process.Start(New ProcessStartInfo With {.FileName = strPathLogFile, .UseShellExecute = True})
+            ' The log is opened with its associated application. Without one, a message says so and the export goes on.
+            Try
+                Process.Start(New ProcessStartInfo With {.FileName = strPathLogFile, .UseShellExecute = True})
+            Catch ex As Exception
+                MsgBox("Die Log-Datei " & strPathLogFile & " konnte nicht geöffnet werden! " & ex.Message)
+            End Try
 
         Else
             MsgBox("Export der SEPA Datei " & strSEPAPathFile & " erfolgreich!")

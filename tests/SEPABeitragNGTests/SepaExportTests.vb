@@ -114,12 +114,15 @@ Public Class SepaExportTests
             Assert.Equal({"Es wurden keine passenden Datensätze ausgewählt."}, Export(w, DialogResult.OK))
             Assert.Empty(Directory.GetFiles(exportDir))
 
-            Doc("1001", "Mitgliedsbeitrag", 25D)
-            Doc("1002", "Mitgliedsbeitrag", 25D)
+            Dim ids = {Doc("1001", "Mitgliedsbeitrag", 25D), Doc("1002", "Mitgliedsbeitrag", 25D)}
             w.ShowJournal(selectAll:=True)
-            Dim boxes = Export(w, DialogResult.OK, DialogResult.No)
+            Dim boxes = Export(w, DialogResult.OK, DialogResult.Yes)
 
             Assert.Contains("Es sind beim Export Fehler aufgetreten", boxes(0))
+            ' Whether or not the log could be opened, the export goes on to the payment date and the window stays open.
+            Assert.Contains(boxes, Function(b) b.StartsWith("Wollen Sie das Zahldatum"))
+            Assert.All(ids, Sub(id) Assert.IsType(Of Date)(Scalars(connStr, "SELECT ZAHLDATUM FROM WFP32_DOKUMENTE WHERE ID = " & id)(0)))
+            Assert.True(Not w.Form.IsDisposed AndAlso w.OnUi(Function() w.Form.Visible))
             Dim log = File.ReadAllLines(Directory.GetFiles(exportDir, "*_BEITRAG.XML*_Logdatei.txt").Single())
             Assert.Equal(2, log.Length)
             Assert.EndsWith(";M1002 Maier Anna IBAN hat nicht die erforderliche Länge. DE2710077777020929970", log(0))
