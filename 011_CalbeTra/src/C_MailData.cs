@@ -323,6 +323,7 @@ namespace CalbeTra
             MyData.MailBody = this.MailBody;
             MyData.ID = this.ID;
             MyData.Tag = this.Tag;
+            MyData.IsUrgent = this.IsUrgent;
 
             if (this.IsBodyView)
             {
