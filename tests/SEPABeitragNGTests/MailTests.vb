@@ -3,7 +3,7 @@ Imports System.IO
 Imports System.Reflection
 
 ''' <summary>
-''' J16: the documents selected in the journal mailed through Outlook's stand-in (stubs/Outlook), whose
+''' The documents selected in the journal mailed through Outlook's stand-in (stubs/Outlook), whose
 ''' sent mails land as .eml files in the folder OUTLOOK_OUTBOX.
 ''' </summary>
 Public Class MailTests

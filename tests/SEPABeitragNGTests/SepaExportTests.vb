@@ -6,8 +6,8 @@ Imports ClosedXML.Excel
 Imports DevExpress.XtraBars
 
 ''' <summary>
-''' J9 (SEPA Export: pain.008 file, log, payment date, protocol PDF) and J14 (Excel export and print preview of
-''' the journal), clicked in the main window against the SQL Server stand-in. The program looks its protocol
+''' The SEPA Export (pain.008 file, log, payment date, protocol PDF) and the Excel export and print preview of
+''' the journal, clicked in the main window against the SQL Server stand-in. The program looks its protocol
 ''' template up beside the running executable (here the test host), so the shipped one is put there first.
 ''' </summary>
 Public Class SepaExportTests

@@ -5,7 +5,7 @@ Imports System.Threading
 Imports SEPA_Beitrag_NG
 
 ''' <summary>
-''' J18: the settings dialog (FrmEinstellungen, from the ribbon's Einstellungen) and its mail template editor
+''' The settings dialog (FrmEinstellungen, from the ribbon's Einstellungen) and its mail template editor
 ''' (FormMailEditor), through their buttons against the SQL Server stand-in; and that the main window and the
 ''' jobs read what they save (FrmMain.GetSetting: the ACL's row of CUST_SEPA_MGBEITRAG, else the global options).
 ''' </summary>

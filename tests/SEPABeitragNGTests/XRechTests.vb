@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Xml.Linq
 
 ''' <summary>
-''' J15: the XRechnung export (bbiExportXRech, hidden in the ribbon): one UBL invoice per selected document of
+''' The XRechnung export (bbiExportXRech, hidden in the ribbon): one UBL invoice per selected document of
 ''' a member who receives XRechnungen, its file name written back to the document.
 ''' </summary>
 Public Class XRechTests
