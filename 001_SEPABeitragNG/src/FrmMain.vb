@@ -115,7 +115,7 @@ Partial Public Class FrmMain
     Dim ColString As Collection
     Dim focusedGv As DevExpress.XtraGrid.Views.Grid.GridView
     Dim bolLoad As Boolean
-#If False Then ' declared with their initial values in FrmMain.2.2.vb
+#If False Then ' declared with their initial values in FrmMain.Constructor.vb
     Dim colDetail As Collection
     Dim alDel As ArrayList
 #End If

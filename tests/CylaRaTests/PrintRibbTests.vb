@@ -6,7 +6,7 @@ Imports CylaRa
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' F_R_PrintRibb as FrmMain.4.vb (PrintCustomReportAddOn) and FrmMain.7.vb (CreateReport) use it.
+''' F_R_PrintRibb as FrmMain.SEPAExport.vb (PrintCustomReportAddOn) and FrmMain.Documents.vb (CreateReport) use it.
 ''' </summary>
 Public Class PrintRibbTests
 
@@ -58,7 +58,7 @@ Public Class PrintRibbTests
         Dim frm As New F_R_PrintRibb With {.IsCustomReport = True}
         frm.PrintReport(Report())
 
-        ' As FrmMain.7.vb:199-210.
+        ' As FrmMain.Documents.vb:199-210.
         Dim bbiEdit = TryCast(frm.GetType().GetField("_bbiEdit", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frm), BarButtonItem)
         Assert.NotNull(bbiEdit)
         Dim mi As MethodInfo = frm.GetType().GetMethod("BbiEdit_ItemClick", BindingFlags.Instance Or BindingFlags.NonPublic)

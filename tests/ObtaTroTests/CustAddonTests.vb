@@ -3,7 +3,7 @@ Imports ObtaTro
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' R_CustAddon as FrmMain.5.vb (Get_R_CustAddon) uses it: template, ids in ADDON_SELECTED_IDS,
+''' R_CustAddon as FrmMain.SEPAExportAlt.vb (Get_R_CustAddon) uses it: template, ids in ADDON_SELECTED_IDS,
 ''' custom parameters, CreateDocument, PDF. Needs the SQL Server stand-in (stubs/SqlServer/start.sh).
 ''' </summary>
 Public Class CustAddonTests

@@ -447,7 +447,7 @@ Partial Public Class FrmMain
     End Sub
 
 
-    ' Members found only in FrmMain.3.2.vb, which is left out of the build.
+    ' Members found only in FrmMain.Journal.Old.vb, which is left out of the build.
 #Region "Report"
     Private Sub InitReportsList()
         bsiRepTemplate.ItemLinks.Clear()

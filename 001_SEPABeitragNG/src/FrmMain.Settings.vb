@@ -468,7 +468,7 @@ Partial Public Class FrmMain
 
     End Sub
 
-    ' Found only in FrmMain.7.2.vb, which is left out of the build.
+    ' Found only in FrmMain.Settings.Old.vb, which is left out of the build.
     Private Sub bbiErstellen_ItemClick(sender As Object, e As ItemClickEventArgs) Handles bbiErstellen.ItemClick
 
         Dim Beitragsart As String = ""

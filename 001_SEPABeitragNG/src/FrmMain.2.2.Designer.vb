@@ -1,4 +1,0 @@
-Partial Class FrmMain
-    Inherits DevExpress.XtraBars.Ribbon.RibbonForm
-
-End Class
