@@ -890,8 +890,8 @@ Namespace DevExpress.XtraGrid.Views.Base
             If TypeOf dc Is DataGridViewButtonColumn Then
                 Dim be = TryCast(col.ColumnEdit, RepositoryItemButtonEdit)
                 If be IsNot Nothing AndAlso CanEdit(col) AndAlso be.Buttons.Count > 0 Then
-                    Dim sender2 As New CellEditorValue(GetRowCellValue(rowHandle, col.FieldName), be)
-                    _grid.BeginInvoke(New Action(Sub() be.RaiseButtonClick(sender2, New ButtonPressedEventArgs(be.Buttons(0)))))
+                    Dim editorValue As New CellEditorValue(GetRowCellValue(rowHandle, col.FieldName), be)
+                    _grid.BeginInvoke(New Action(Sub() be.RaiseButtonClick(editorValue, New ButtonPressedEventArgs(be.Buttons(0)))))
                 End If
             ElseIf HasListPopup(col) Then
                 If CanEdit(col) Then ShowListPopup(rowHandle, col, dc)

@@ -255,11 +255,11 @@ Namespace DevExpress.XtraReports.UI
             Dim total As Single = lh * lines.Count
             Dim a As Integer = CInt(it.Align)
             Dim top As Single = inner.Top
-            If (a And (16 Or 32 Or 64 Or 128)) <> 0 Then top = inner.Top + (inner.Height - total) / 2
-            If (a And (256 Or 512 Or 1024 Or 2048)) <> 0 Then top = inner.Bottom - total
+            If (a And (TextAlignment.MiddleLeft Or TextAlignment.MiddleCenter Or TextAlignment.MiddleRight Or TextAlignment.MiddleJustify)) <> 0 Then top = inner.Top + (inner.Height - total) / 2
+            If (a And (TextAlignment.BottomLeft Or TextAlignment.BottomCenter Or TextAlignment.BottomRight Or TextAlignment.BottomJustify)) <> 0 Then top = inner.Bottom - total
             Dim h As StringAlignment = StringAlignment.Near
-            If (a And (2 Or 32 Or 512)) <> 0 Then h = StringAlignment.Center
-            If (a And (4 Or 64 Or 1024)) <> 0 Then h = StringAlignment.Far
+            If (a And (TextAlignment.TopCenter Or TextAlignment.MiddleCenter Or TextAlignment.BottomCenter)) <> 0 Then h = StringAlignment.Center
+            If (a And (TextAlignment.TopRight Or TextAlignment.MiddleRight Or TextAlignment.BottomRight)) <> 0 Then h = StringAlignment.Far
             For i As Integer = 0 To lines.Count - 1
                 DrawTextLine(lines(i), it.Font, New RectangleF(inner.X, top + i * lh, inner.Width, lh), h, it.ForeColor)
             Next
