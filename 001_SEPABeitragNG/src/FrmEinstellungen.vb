@@ -15,8 +15,6 @@ Public Class FrmEinstellungen
 
     Public Function Run() As Boolean
 
-        Dim res As Boolean = False
-
         ' The connection is checked before LoadData queries the database.
         C_ConnStr.CheckConnection()
 
@@ -26,9 +24,7 @@ Public Class FrmEinstellungen
 
         Me.ShowDialog()
 
-        res = bolChange
-
-        Return res
+        Return bolChange
     End Function
 
 

@@ -92,9 +92,8 @@ Public Class C_RepSharedData
     End Property
 
     Private Shared Function ConnOK() As Boolean
-        Dim result As Boolean = _myConnection IsNot Nothing AndAlso _
+        Return _myConnection IsNot Nothing AndAlso _
           _myConnection.State = ConnectionState.Open
-        Return result
     End Function
 
     Public Shared Sub CloseSqlConnection()

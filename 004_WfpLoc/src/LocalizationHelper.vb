@@ -193,11 +193,9 @@ Partial Public Class C_Loc
   ''' base type; otherwise it returns True at the top of the chain.
   ''' </summary>
   Private Shared Function ParentTypCtrl(ByRef Ctrl As Object) As Boolean
-    Dim bResult As Boolean
     If Ctrl.Parent Is Nothing Then Return True
     If Ctrl.GetType.BaseType.BaseType.Name = "XtraUserControl" Then Return False
-    bResult = ParentTypCtrl(Ctrl.Parent)
-    Return bResult
+    Return ParentTypCtrl(Ctrl.Parent)
   End Function
   Public Shared Sub LoadFormStrings(ByRef fForm As Object)
     LoadFormStrings(fForm, "")

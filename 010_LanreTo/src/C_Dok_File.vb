@@ -16,8 +16,7 @@ Public MustInherit Class C_Dok_File
 
     Public Property PathDokInFilesystem() As String
         Get
-            Dim strTemp As String = _PathDokInFilesystem
-            Return strTemp
+            Return _PathDokInFilesystem
         End Get
         Set(ByVal Value As String)
             _PathDokInFilesystem = Value
@@ -31,8 +30,7 @@ Public MustInherit Class C_Dok_File
         Get
             ' An empty path means documents are not kept in the file system. In VB, Nothing also
             ' compares equal to "".
-            Dim b As Boolean = (PathDokInFilesystem <> "")
-            Return b
+            Return (PathDokInFilesystem <> "")
         End Get
     End Property
     ''' <summary>

@@ -80,8 +80,7 @@ namespace CalbeTra
         {
             get
             {
-                var MyMailCC = this._Cc;
-                return MyMailCC;
+                return this._Cc;
             }
 
             set
@@ -99,8 +98,7 @@ namespace CalbeTra
         {
             get
             {
-                var MyMailTo = this._To;
-                return MyMailTo;
+                return this._To;
             }
 
             set
@@ -118,8 +116,7 @@ namespace CalbeTra
         {
             get
             {
-                var MyMailBCC = this._Bcc;
-                return MyMailBCC;
+                return this._Bcc;
             }
 
             set
@@ -137,8 +134,7 @@ namespace CalbeTra
         {
             get
             {
-                var MyMailFrom = this._From;
-                return MyMailFrom;
+                return this._From;
             }
 
             set

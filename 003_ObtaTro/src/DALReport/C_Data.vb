@@ -223,9 +223,8 @@ Friend Class C_Data
     End Function
 
     Public Shared Function ParBindDate(ByVal nameOfPar As String, ByVal value As Date?) As SqlClient.SqlParameter
-        Dim result As New SqlClient.SqlParameter(nameOfPar, SqlDbType.Date, 0, ParameterDirection.Input, _
+        Return New SqlClient.SqlParameter(nameOfPar, SqlDbType.Date, 0, ParameterDirection.Input, _
             True, CType(0, Byte), CType(0, Byte), nameOfPar, DataRowVersion.Current, value)
-        Return result
     End Function
 
     Public Shared Function ParBindDateTime(ByVal nameOfPar As String, ByVal value As Date?) As SqlClient.SqlParameter
