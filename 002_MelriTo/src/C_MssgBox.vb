@@ -15,16 +15,16 @@ Public Class C_MssgBox
         Dim buttons As MessageBoxButtons = CType(style And &H7, MessageBoxButtons)
         Dim icon As MessageBoxIcon
         Select Case style And &H70
-            Case 16 : icon = MessageBoxIcon.Error
-            Case 32 : icon = MessageBoxIcon.Question
-            Case 48 : icon = MessageBoxIcon.Warning
-            Case 64 : icon = MessageBoxIcon.Information
+            Case MsgBoxStyle.Critical : icon = MessageBoxIcon.Error
+            Case MsgBoxStyle.Question : icon = MessageBoxIcon.Question
+            Case MsgBoxStyle.Exclamation : icon = MessageBoxIcon.Warning
+            Case MsgBoxStyle.Information : icon = MessageBoxIcon.Information
             Case Else : icon = MessageBoxIcon.None
         End Select
         Dim defaultButton As MessageBoxDefaultButton
         Select Case style And &H300
-            Case 256 : defaultButton = MessageBoxDefaultButton.Button2
-            Case 512 : defaultButton = MessageBoxDefaultButton.Button3
+            Case MsgBoxStyle.DefaultButton2 : defaultButton = MessageBoxDefaultButton.Button2
+            Case MsgBoxStyle.DefaultButton3 : defaultButton = MessageBoxDefaultButton.Button3
             Case Else : defaultButton = MessageBoxDefaultButton.Button1
         End Select
         If strTitle = "" Then strTitle = Application.ProductName

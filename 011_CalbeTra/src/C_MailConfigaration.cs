@@ -167,7 +167,7 @@ public class C_MailConfigaration : C_ValidData
 		}
 	}
 
-	public bool UseOAuth2Client => SendMailUsing == 1;
+	public bool UseOAuth2Client => SendMailUsing == SendMailUsingOuth;
 
 	/// <summary>
 	/// True for every SendMailUsing value that is neither 1 nor 2, so an unknown number falls back
@@ -185,7 +185,7 @@ public class C_MailConfigaration : C_ValidData
 		}
 	}
 
-	public bool UseGraphClient => SendMailUsing == 2;
+	public bool UseGraphClient => SendMailUsing == SendMailUsingGrap;
 
 	public int SendMailUsing
 	{
@@ -429,11 +429,11 @@ public class C_MailConfigaration : C_ValidData
 		_notifyEmail = false;
 		_usernameEmailFormat = true;
 		_useUserCredentials = true;
-		_sendMailType = 0;
+		_sendMailType = SendMailUsingSmtp;
 		_smtpInboxSslTls = false;
 		_useInboxAuthenticateOAuth2 = false;
 		_smtpInboxImap = false;
-		_sendMailType = 0;
+		_sendMailType = SendMailUsingSmtp;
 	}
 
 	public C_MailConfigaration(string pSmtpHost, string pSmtpPort)
@@ -449,9 +449,9 @@ public class C_MailConfigaration : C_ValidData
 	/// </summary>
 	public C_MailConfigaration CloneData()
 	{
-		C_MailConfigaration c_MailConfigaration = JsonSerializer.Deserialize<C_MailConfigaration>(JsonSerializer.Serialize(this));
-		c_MailConfigaration.CheckUserNameMailFormat = _usernameEmailFormat;
-		return c_MailConfigaration;
+		C_MailConfigaration clone = JsonSerializer.Deserialize<C_MailConfigaration>(JsonSerializer.Serialize(this));
+		clone.CheckUserNameMailFormat = _usernameEmailFormat;
+		return clone;
 	}
 
 	/// <summary>
@@ -461,7 +461,7 @@ public class C_MailConfigaration : C_ValidData
 	/// </summary>
 	public override bool ValidData()
 	{
-		bool flag = false;
+		bool valid = false;
 		CleaErrors();
 		if (UseOAuth2Client || UseGraphClient)
 		{
@@ -482,7 +482,7 @@ public class C_MailConfigaration : C_ValidData
 		}
 		if (!IsValid)
 		{
-			flag = false;
+			valid = false;
 		}
 		else
 		{
@@ -538,8 +538,8 @@ public class C_MailConfigaration : C_ValidData
 					}
 				}
 			}
-			flag = IsValid;
+			valid = IsValid;
 		}
-		return flag;
+		return valid;
 	}
 }
