@@ -39,14 +39,14 @@ Public Class C_ReportPrefix
     Public Const repPrefix_Betriebswerk As String = "FBW"
     Public Const repPrefix_MassnahmeFMP As String = "FMP"
 
-    '<EBIA-58> Neue Prefix
+    ' Neue Prefix
     Public Const repPrefix_LogistikTransport As String = "LGS_TA"
     Public Const repPrefix_LogistikLieferschein As String = "LGS_LI"
     Public Const repPrefix_LogistikBereitstellung As String = "LGS_BM"
     Public Const repPrefix_LogistikAnlieferung As String = "LGS_AN"
     Public Const repPrefix_LogistikAnnahmeschein As String = "LGS_ANH"
 
-    ' EBIA-53 Prefixes  Nodes der Listen zur Kopplung mit Prefixliste
+    ' Prefixes  Nodes der Listen zur Kopplung mit Prefixliste
     ' jeder weitere kommt hier dazu
 
     Public Shared Function GetReportPrefixList() As List(Of String)
