@@ -189,20 +189,20 @@ Partial Public Class FrmMain
         Dim strSQL As String = ""
         Dim strIDs As String = GetIDs_WFP32_DOKUMENTE()
         Dim X As Integer, _anz As Integer = 0
-        Dim strREGAL_LAGER_IDs() As String = Split(strIDs, ",")
+        Dim strDokumentIDs() As String = Split(strIDs, ",")
         ' Clears this user's and ACL's earlier selection for this add-on before the current
         ' selection is written.
         strSQL = "delete From ADDON_SELECTED_IDS Where ID_ADDON = 20201125 And ID_USERS =  " & C_SharedData.ID_User & " And ID_ACL = " & C_SharedData.ID_ACL
         C_Data.ExecuteSQL(strSQL)
 
         ' Splitting an empty string gives one empty element, so that case means no IDs.
-        If Not (UBound(strREGAL_LAGER_IDs) = 0 And strREGAL_LAGER_IDs(0) = "") Then
+        If Not (UBound(strDokumentIDs) = 0 And strDokumentIDs(0) = "") Then
             strSQL = "insert into ADDON_SELECTED_IDS (DATUM, ID_USERS, ID_ACL, ID_ADDON, ID_SELECTED) values "
             strBack = ""
-            For X = 0 To UBound(strREGAL_LAGER_IDs)
+            For X = 0 To UBound(strDokumentIDs)
                 _anz += 1
 
-                strBack = strBack & "  (getdate()," & C_SharedData.ID_User & ", " & C_SharedData.ID_ACL & ", 20201125, " & strREGAL_LAGER_IDs(X) & "),"
+                strBack = strBack & "  (getdate()," & C_SharedData.ID_User & ", " & C_SharedData.ID_ACL & ", 20201125, " & strDokumentIDs(X) & "),"
 
                 ' _anz / 100 is floating-point division and equals 1 only when _anz reaches 100.
                 ' Each INSERT therefore carries at most 100 rows. For example, 250 IDs give
