@@ -281,7 +281,7 @@ Public Class Executor
             Query("CALL " & call_, varToks, vars)
             results.Add(New ResultSet)
         ElseIf ret = "void" Then
-            Dim r = Query("SELECT " & call_, varToks, vars, discardRows:=True)
+            Query("SELECT " & call_, varToks, vars, discardRows:=True)
             results.Add(New ResultSet)
         ElseIf ret = "refcursor" Then
             Dim own = _tx Is Nothing
@@ -321,7 +321,7 @@ Public Class Executor
 
     ' ---------------------------------------------------------------- PostgreSQL
 
-    ''' <summary>Runs one PostgreSQL statement; spellTokens are the statement as the client wrote it
+    ''' <summary>Runs one PostgreSQL statement; spellToks are the statement as the client wrote it
     ''' (for the spelling of result column names) and name the @variables it uses.</summary>
     Private Function Query(sql As String, spellToks As List(Of Tok), vars As Dictionary(Of String, SqlValue), Optional discardRows As Boolean = False) As ResultSet
         Log("  PG " & sql)

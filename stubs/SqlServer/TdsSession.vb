@@ -461,7 +461,7 @@ Public Class TdsSession
         End Function
 
         Private Shared Function DateFromDays(days As Integer) As DateTime
-            Return New DateTime(1, 1, 1).AddDays(days)
+            Return Day0.AddDays(days)
         End Function
 
         Private Function Time(scale As Integer, len As Integer) As TimeSpan
@@ -582,12 +582,12 @@ Public Class TdsSession
         Private Function DateTimeValue(len As Integer) As SqlValue
             If len = 4 Then
                 Dim days = U16(), mins = U16()
-                Return New SqlValue(New DateTime(1900, 1, 1).AddDays(days).AddMinutes(mins), NpgsqlDbType.Timestamp)
+                Return New SqlValue(Day1900.AddDays(days).AddMinutes(mins), NpgsqlDbType.Timestamp)
             End If
             Dim d = BitConverter.ToInt32(Take(4), 0)
             Dim t300 = BitConverter.ToUInt32(Take(4), 0)
             Dim ms = Math.Round(t300 * 10.0 / 3.0)
-            Return New SqlValue(New DateTime(1900, 1, 1).AddDays(d).AddMilliseconds(ms), NpgsqlDbType.Timestamp)
+            Return New SqlValue(Day1900.AddDays(d).AddMilliseconds(ms), NpgsqlDbType.Timestamp)
         End Function
 
         Private Function MoneyValue(len As Integer) As SqlValue
