@@ -123,7 +123,7 @@ Public Class AppMgr
                 ' count. For example "A;B" is written as "A,B".
                 Dim fields = row.ItemArray.Select(Function(obj) obj.ToString().Replace(";", ","))
 
-                sb.AppendLine(String.Join(";", fields).Replace("'", "''"))
+                sb.AppendLine(String.Join(";", fields))
             Next
 
             Dim objWriter As New System.IO.StreamWriter(sPfad)
@@ -141,7 +141,7 @@ Public Class AppMgr
             If Not System.IO.Directory.Exists(sPfad) Then Exit Sub
             If Right(sPfad, 1) <> "\" Then sPfad += "\"
             ' The time stamp gives each run its own file name. This file has no header row.
-            sPfad += System.DateTime.Now.ToString("yyyyMMdd_hhmmss") & "_Adressen.csv"
+            sPfad += System.DateTime.Now.ToString("yyyyMMdd_HHmmss") & "_Adressen.csv"
 
             ' The selection goes in as the first quoted argument of the procedure, with single
             ' quotes doubled. The second argument is always 1.
@@ -150,7 +150,7 @@ Public Class AppMgr
             Dim sb As New System.Text.StringBuilder()
             For Each row As DataRow In dt_export.Rows
                 Dim fields = row.ItemArray.Select(Function(obj) obj.ToString().Replace(";", ","))
-                sb.AppendLine(String.Join(";", fields).Replace("'", "''"))
+                sb.AppendLine(String.Join(";", fields))
             Next
 
             Dim objWriter As New System.IO.StreamWriter(sPfad)
@@ -185,7 +185,7 @@ Public Class AppMgr
 
         End Try
 
-        szQuery = "alter table WFP32_DOKUMENTE ADD ID_T_MWST DATE NULL"
+        szQuery = "alter table WFP32_DOKUMENTE ADD ID_T_MWST int NULL"
         Try
             CurrCom.CommandText = szQuery
             CurrCom.ExecuteNonQuery()
@@ -266,6 +266,8 @@ Public Class AppMgr
             C_Data.CloseConnection()
         End If
 
+        GC.KeepAlive(appMutex)
+
     End Sub
 
     Private Shared Function CheckConnection() As Boolean
@@ -295,9 +297,9 @@ Public Class AppMgr
                     End If
                 ElseIf sParts(i).Contains("Integrated Security") Or sParts(i).Contains("Trusted_Connection") Then
                     If sParts(i).Split("=").Count > 1 Then
-                        ' Only the value "true", in any case, counts. "Integrated Security=SSPI"
+                        ' The values "true" and "sspi", in any case, count. Any other value
                         ' still requires User ID and Password below.
-                        If sParts(i).Split("=")(1).ToLower = "true" Then
+                        If sParts(i).Split("=")(1).Trim.ToLower = "true" OrElse sParts(i).Split("=")(1).Trim.ToLower = "sspi" Then
                             bCredentialsNeeded = True
                         End If
                     End If

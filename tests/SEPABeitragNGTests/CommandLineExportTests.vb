@@ -30,7 +30,7 @@ Public Class CommandLineExportTests
         RunMain(connStr, "EXPORT_UMSETZUNG")
 
         Assert.Equal({"Kostenstellen.csv"}, Directory.GetFiles(folder).Select(Function(f) Path.GetFileName(f)))
-        Assert.Equal({"KOSTENSTELLE;BEZEICHNUNG", "9001;FBG Oberland", "9002;FBG Unterland", "9003;FBG Ost,West d''Ammer", ""},
+        Assert.Equal({"KOSTENSTELLE;BEZEICHNUNG", "9001;FBG Oberland", "9002;FBG Unterland", "9003;FBG Ost,West d'Ammer", ""},
                      File.ReadAllLines(Path.Combine(folder, "Kostenstellen.csv")))
     End Sub
 
@@ -52,7 +52,7 @@ Public Class CommandLineExportTests
         Dim name = Path.GetFileName(files(0))
         Assert.Matches("^\d{8}_\d{6}_Adressen\.csv$", name)
         Assert.StartsWith(started.ToString("yyyyMMdd"), name)
-        Assert.Equal({"7001;Holz & Co, O''Brien KG;;Sägewerkstraße 4;83646;Bad Beispiel;;",
+        Assert.Equal({"7001;Holz & Co, O'Brien KG;;Sägewerkstraße 4;83646;Bad Beispiel;;",
                       "7002;Lechner;Franz;Am Bach 1;94032;Musterau;DE02120300000000202051;" & bic, ""},
                      File.ReadAllLines(files(0)))
     End Sub
