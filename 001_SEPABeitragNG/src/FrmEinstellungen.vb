@@ -184,6 +184,7 @@ Public Class FrmEinstellungen
             Call C_Data.ExecuteSQL(sql_update)
         Catch ex As Exception
             MessageBox.Show("Einstellungen konnten nicht erfolgreich gespeichert werden!")
+            Exit Sub
         End Try
 
         SaveSteuer()
