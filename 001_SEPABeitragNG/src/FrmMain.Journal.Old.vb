@@ -182,9 +182,9 @@ Partial Public Class FrmMain
             & " T_BLZ.KURZ as Bank, " & vbCr _
             & " T_BLZ.BIC " & vbCr _
             & " from adr  " & vbCr _
-            & " left join ADR_BANK on adr.id = ADR_BANK.ID_ADR " & vbCr _
+            & " left join ADR_BANK on adr.id = ADR_BANK.ID_ADR and ISNULL(ADR_BANK.UNZULASSIG,0) = 0 " & vbCr _
             & " Left Join T_BLZ on ADR_BANK.ID_T_BLZ = T_BLZ.ID " & vbCr _
-            & " where adr.ID = " & ID_ADR & " and ISNULL(ADR_BANK.UNZULASSIG,0) = 0 " & vbCr _
+            & " where adr.ID = " & ID_ADR & " " & vbCr _
             & " order by ADR_BANK.BEITRAEGE desc, ADR_BANK.RECHNUNG desc, ADR_BANK.GUTSCHRIFT desc "
 
         Dim TempTab As DataTable = C_Data.Table(strSQL)
@@ -227,7 +227,7 @@ Partial Public Class FrmMain
         ' cut below. Checked tags 3 and 7 give "0,3,7".
         Dim strBeitragsTypen As String = "0,"
         For Each node As DevExpress.XtraTreeList.Nodes.TreeListNode In tlRechJournal.GetAllCheckedNodes
-            strBeitragsTypen = strBeitragsTypen & node.Tag & ","
+            If node.Level > 0 Then strBeitragsTypen = strBeitragsTypen & node.Tag & ","
         Next
         ' Unbinding first means a missing sub-group leaves an empty grid rather than the previous
         ' result.
@@ -344,7 +344,7 @@ Partial Public Class FrmMain
 
             ' MainID 0, as sent by a date change, skips refocusing.
             If MainID <> 0 Then
-                FocusedRow = gvJournal.LocateByDisplayText(FocusedRow, gvJournal.Columns("ID_RECH_KOPF"), MainID)
+                FocusedRow = gvJournal.LocateByDisplayText(FocusedRow, gvJournal.Columns("ID"), MainID)
                 ' Integer.MinValue means no row matched, so focus stays where it is.
                 If FocusedRow = Integer.MinValue Then
                     'Nichts machen lassen, weil es nicht gefunden wurde.
@@ -451,9 +451,9 @@ Partial Public Class FrmMain
         Dim FocusedRow = 0
 
         If Not IsNothing(gvJournal) Then
-            MainID = gvJournal.GetFocusedRowCellValue("ID_RECH_KOPF")
+            MainID = gvJournal.GetFocusedRowCellValue("ID")
         Else
-            MainID = gvJournal.GetFocusedRowCellValue("ID_RECH_KOPF")
+            MainID = gvJournal.GetFocusedRowCellValue("ID")
         End If
 
         RefreshGrid(MainID)
