@@ -58,7 +58,7 @@ Partial Public Class FrmMain
             Dim anum As String = "0,"
             Dim checkedNodes As List(Of TreeListNode) = tlRechJournal.GetAllCheckedNodes()
             For Each node As TreeListNode In checkedNodes
-                anum = (anum & node.Tag & ",")
+                If node.Level > 0 Then anum = (anum & node.Tag & ",")
             Next
             ' The grid is emptied before the group check, so it stays empty when no group is
             ' selected.
@@ -176,7 +176,7 @@ Partial Public Class FrmMain
                     gvJournal.Columns("ZAHLBETRAG").SummaryItem.DisplayFormat = "Summe {0:n2}"
                 End If
                 If MainID <> 0 Then
-                    lngId_Row = gvJournal.LocateByDisplayText(lngId_Row, gvJournal.Columns("ID_RECH_KOPF"), MainID)
+                    lngId_Row = gvJournal.LocateByDisplayText(lngId_Row, gvJournal.Columns("ID"), MainID)
                     If lngId_Row <> Integer.MinValue Then
                         gvJournal.FocusedRowHandle = lngId_Row
                     End If
@@ -307,9 +307,9 @@ Partial Public Class FrmMain
         End If
         Dim lngMainid As Integer
         If IsNothing(gvJournal) = False Then
-            lngMainid = gvJournal.GetFocusedRowCellValue("ID_RECH_KOPF")
+            lngMainid = gvJournal.GetFocusedRowCellValue("ID")
         Else
-            lngMainid = gvJournal.GetFocusedRowCellValue("ID_RECH_KOPF")
+            lngMainid = gvJournal.GetFocusedRowCellValue("ID")
         End If
 
         RefreshGrid(lngMainid)
@@ -437,8 +437,8 @@ Partial Public Class FrmMain
         If pfad <> "" Then
             ' The file name is the configured path plus a timestamp, so the setting must end with
             ' a path separator.
-            pfad = pfad & DateTime.Now.ToString("yyyyMMdd_hhmmss") & "_BEITRAG.XML"
-            strPathLogFile = pfad & DateTime.Now.ToString("yyyyMMdd_hhmmss") & "_Logdatei.txt"
+            strPathLogFile = pfad & DateTime.Now.ToString("yyyyMMdd_HHmmss") & "_Logdatei.txt"
+            pfad = pfad & DateTime.Now.ToString("yyyyMMdd_HHmmss") & "_BEITRAG.XML"
 
             ExportBeitragSEPA(pfad)
             RefreshGrid(0)
@@ -601,8 +601,8 @@ Partial Public Class FrmMain
 
         strSQL = ""
         ' TOP 1 with this ordering prefers the account flagged for fees, then invoice, then
-        ' credit. The left joins with ISNULL keep the address when it has no permitted bank row,
-        ' and then the bank fields come back empty.
+        ' credit. The bank rows not permitted are left out in the join, so the address is still
+        ' found when it has no permitted bank row, and then the bank fields come back empty.
         strSQL = "select TOP 1 isnull(VORNAME + ' ', '')  + isnull(name,'') as Name, " & vbCr _
             & " strasse, isnull(PLZ + ' ', '')   + isnull(ORT,'') as ORT, " & vbCr _
             & " ADR_BANK.GLAUBIGER_ID, " & vbCr _
@@ -610,9 +610,9 @@ Partial Public Class FrmMain
             & " T_BLZ.KURZ as Bank, " & vbCr _
             & " T_BLZ.BIC " & vbCr _
             & " from adr  " & vbCr _
-            & " left join ADR_BANK on adr.id = ADR_BANK.ID_ADR " & vbCr _
+            & " left join ADR_BANK on adr.id = ADR_BANK.ID_ADR and ISNULL(ADR_BANK.UNZULASSIG,0) = 0 " & vbCr _
             & " Left Join T_BLZ on ADR_BANK.ID_T_BLZ = T_BLZ.ID " & vbCr _
-            & " where adr.ID = " & ID_ADR & " and ISNULL(ADR_BANK.UNZULASSIG,0) = 0 " & vbCr _
+            & " where adr.ID = " & ID_ADR & " " & vbCr _
             & " order by ADR_BANK.BEITRAEGE desc, ADR_BANK.RECHNUNG desc, ADR_BANK.GUTSCHRIFT desc "
 
         Dim TempTab As DataTable = C_Data.Table(strSQL)

@@ -123,7 +123,7 @@ Public Class SepaExportTests
             Assert.Contains(boxes, Function(b) b.StartsWith("Wollen Sie das Zahldatum"))
             Assert.All(ids, Sub(id) Assert.IsType(Of Date)(Scalars(connStr, "SELECT ZAHLDATUM FROM WFP32_DOKUMENTE WHERE ID = " & id)(0)))
             Assert.True(Not w.Form.IsDisposed AndAlso w.OnUi(Function() w.Form.Visible))
-            Dim log = File.ReadAllLines(Directory.GetFiles(exportDir, "*_BEITRAG.XML*_Logdatei.txt").Single())
+            Dim log = File.ReadAllLines(Directory.GetFiles(exportDir, "*_Logdatei.txt").Single())
             Assert.Equal(2, log.Length)
             Assert.EndsWith(";M1002 Maier Anna IBAN hat nicht die erforderliche Länge. DE2710077777020929970", log(0))
             Assert.EndsWith(";Es sind 1 Fehler von gesamt 2 Buchungen aufgetreten. Kontrollsumme: EUR " & CStr(50.0), log(1))
