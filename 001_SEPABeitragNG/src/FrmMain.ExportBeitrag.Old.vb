@@ -37,9 +37,8 @@ Partial Public Class FrmMain
         colDetail.Clear()
         colDetail.Add(C_Data.Table("cust_midetor_FIBU_ADDISON_Buchungsdatei", {C_Data.ParBindInt32("ID_Rechkopf", ID_rech_Kopf), C_Data.ParBindInt32("kontrolle", kontrolle)}), ID_rech_Kopf.ToString(), 1)
 
-        Detail = colDetail(ID_rech_Kopf.ToString())
         Dim dt As DataTable = colDetail(ID_rech_Kopf.ToString())
-        If dt.Rows.Count < 1 Then Exit Function
+        If dt.Rows.Count < 1 Then Return dt
 
         ' Amounts are negated unless the address category marks an outgoing invoice. For example,
         ' gross 100 on an incoming invoice gives BETRAGBRUTTO -100. Surcharges whose BEZEICHNUNG
@@ -111,12 +110,10 @@ Partial Public Class FrmMain
         ' With no export path configured, neither the export nor the grid refresh runs.
         If exportPath = "" Then
         Else
-            ' The timestamp prefix in yyyyMMdd_hhmmss format keeps separate runs from overwriting
+            ' The timestamp prefix in yyyyMMdd_HHmmss format keeps separate runs from overwriting
             ' each other's files.
-            exportPath = $"{exportPath}{Date.Now.ToString("yyyyMMdd_hhmmss")}_BEITRAG.XML"
-            ' This is built from exportPath after the XML file name was appended, so the log name
-            ' starts with the full XML path.
-            strPathLogFile = $"{exportPath}{Date.Now.ToString("yyyyMMdd_hhmmss")}_Logdatei.txt"
+            strPathLogFile = $"{exportPath}{Date.Now.ToString("yyyyMMdd_HHmmss")}_Logdatei.txt"
+            exportPath = $"{exportPath}{Date.Now.ToString("yyyyMMdd_HHmmss")}_BEITRAG.XML"
 
             ExportBeitragSEPA(exportPath)
 
