@@ -116,7 +116,7 @@ Partial Public Class FrmMain
             If intZaehlerBuchungen <= 1 Then
                 strCreditorIBAN = txtIBAN.Text.Replace(" ", "")
                 strCreditorBIC = txtBIC.Text.Replace(" ", "")
-                strCreditor = Strings.Left(txtMandant.Text, 70)
+                strCreditor = XmlText(Strings.Left(txtMandant.Text, 70))
                 strCreditorSatzID = txtGlaubID.Text
             End If
 
@@ -256,7 +256,7 @@ Partial Public Class FrmMain
             strXMLData = strXMLData & "                                </FinInstnId>" & vbNewLine
             strXMLData = strXMLData & "                            </DbtrAgt>" & vbNewLine
             strXMLData = strXMLData & "                            <Dbtr>" & vbNewLine
-            strXMLData = strXMLData & "                                <Nm>" & strDebName & "</Nm>" & vbNewLine
+            strXMLData = strXMLData & "                                <Nm>" & XmlText(strDebName) & "</Nm>" & vbNewLine
             strXMLData = strXMLData & "                            </Dbtr>" & vbNewLine
 
             strXMLData = strXMLData & "                            <DbtrAcct>" & vbNewLine
@@ -265,7 +265,7 @@ Partial Public Class FrmMain
             strXMLData = strXMLData & "                                </Id>" & vbNewLine
             strXMLData = strXMLData & "                            </DbtrAcct>" & vbNewLine
             strXMLData = strXMLData & "                            <RmtInf>" & vbNewLine
-            strXMLData = strXMLData & "                                <Ustrd>" & strReportData & "</Ustrd>" & vbNewLine
+            strXMLData = strXMLData & "                                <Ustrd>" & XmlText(strReportData) & "</Ustrd>" & vbNewLine
             strXMLData = strXMLData & "                            </RmtInf>" & vbNewLine
             strXMLData = strXMLData & "         </DrctDbtTxInf>" & vbNewLine
             intZaehlerReport = intZaehlerReport + 1
@@ -320,7 +320,7 @@ Partial Public Class FrmMain
         strXMLHeader = strXMLHeader & "     <GrpHdr>" & vbNewLine
         strXMLHeader = strXMLHeader & "         <MsgId>" & strE2E & strMsgID & "</MsgId>" & vbNewLine                  ' MsgId
         strXMLHeader = strXMLHeader & "         <CreDtTm>" & DateTime.Now.ToString("yyyy-MM-dd") & "T" & DateTime.Now.ToString("HH:mm:ss") & "</CreDtTm>" & vbNewLine
-        strXMLHeader = strXMLHeader & "         <NbOfTxs>" & intZaehlerBuchungen & "</NbOfTxs>" & vbNewLine                 ' Anzahl Buchungseinträge
+        strXMLHeader = strXMLHeader & "         <NbOfTxs>" & intZaehlerReport & "</NbOfTxs>" & vbNewLine                 ' Anzahl Buchungseinträge
         strXMLHeader = strXMLHeader & "         <CtrlSum>" & Replace(Math.Round(dblCtrlSum, 2), ",", ".") & "</CtrlSum>" & vbNewLine       ' Summe der Beträge
         strXMLHeader = strXMLHeader & "         <InitgPty>" & vbNewLine
         strXMLHeader = strXMLHeader & "               <Nm>" & strCreditor & "</Nm>" & vbNewLine
@@ -331,9 +331,8 @@ Partial Public Class FrmMain
         strXMLHeader = strXMLHeader & "         <PmtInfId>" & "LS00" & strE2E & strMsgID & "</PmtInfId>" & vbNewLine
         strXMLHeader = strXMLHeader & "         <PmtMtd>DD</PmtMtd>" & vbNewLine                                           ' CreditTransfer = Creditor ueberweist   und  Direct-Debit Debitor wird lastgeschrieben
         strXMLHeader = strXMLHeader & "         <BtchBookg>true</BtchBookg>" & vbNewLine
-        ' This count holds the written transactions, while the GrpHdr count holds all selected
-        ' rows. The two differ when amounts were merged. CtrlSum is the same in both because
-        ' merging keeps the total.
+        ' This count holds the written transactions, as does the GrpHdr count. CtrlSum is the
+        ' same in both because merging keeps the total.
         strXMLHeader = strXMLHeader & "         <NbOfTxs>" & intZaehlerReport & "</NbOfTxs>" & vbNewLine                    ' Anzahl exportierter Buchungseinträge
         strXMLHeader = strXMLHeader & "         <CtrlSum>" & Replace(Math.Round(dblCtrlSum, 2), ",", ".") & "</CtrlSum>" & vbNewLine
 
@@ -435,7 +434,7 @@ Partial Public Class FrmMain
                 saveFileDialog.InitialDirectory = GetPathFromSetting("SEPA_MGBEITRAG_PDF_EXPORT_PFAD")
                 ' The PDF goes to the configured folder under a timestamped name without asking
                 ' the user.
-                saveFileDialog.FileName = Path.Combine(saveFileDialog.InitialDirectory, DateTime.Now.ToString("yyyyMMdd_hhmmss") & "_SEPAExport_Protokoll.pdf")
+                saveFileDialog.FileName = Path.Combine(saveFileDialog.InitialDirectory, DateTime.Now.ToString("yyyyMMdd_HHmmss") & "_SEPAExport_Protokoll.pdf")
 
                 ' Exportieren:
                 objXtraReporting.ExportToPdf(saveFileDialog.FileName, Nothing)

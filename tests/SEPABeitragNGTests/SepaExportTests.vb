@@ -88,9 +88,9 @@ Public Class SepaExportTests
             Export(w, DialogResult.OK, DialogResult.No)
 
             Dim x = XDocument.Load(Directory.GetFiles(exportDir, "*_BEITRAG.XML").Single()).Root.Element(Pain + "CstmrDrctDbtInitn")
-            ' Huber's two documents become one debit; the group header still counts the rows.
+            ' Huber's two documents become one debit, and both headers count the debits.
             Assert.Equal({"M1001|54.5", "M1002|25"}, Transactions(x).Select(Function(t) String.Join("|", t.Split("|"c).Take(2))))
-            Assert.Equal("3", x.Element(Pain + "GrpHdr").Element(Pain + "NbOfTxs").Value)
+            Assert.Equal("2", x.Element(Pain + "GrpHdr").Element(Pain + "NbOfTxs").Value)
             Assert.Equal("2", x.Element(Pain + "PmtInf").Element(Pain + "NbOfTxs").Value)
             Assert.Equal("79.5", x.Element(Pain + "PmtInf").Element(Pain + "CtrlSum").Value)
             Dim ustrd = x.Descendants(Pain + "Ustrd").First().Value
@@ -130,6 +130,23 @@ Public Class SepaExportTests
             ' The file is still written, with both debits.
             Dim x = XDocument.Load(Directory.GetFiles(exportDir, "*_BEITRAG.XML").Single()).Root
             Assert.Equal({"AT611904300234573201", "DE2710077777020929970"}, x.Descendants(Pain + "DbtrAcct").Select(Function(a) a.Descendants(Pain + "IBAN").Single().Value))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AmpersandAndAngleBracketsInNamesAndPurposeAreEscapedInTheFile()
+        Execute(connStr, "UPDATE CUST_SEPA_MGBEITRAG SET SEPA_EXPORT_PROTOKOLL_DEAKTIVIEREN = 1")
+        Execute(connStr, "UPDATE ADR_BANK SET KONTOINHABER = 'Huber <Josef>' WHERE MANDAT_NR = 'M1001'")
+        Using w As New MainWindow(connStr)
+            Execute(connStr, "UPDATE WFP32_DOKUMENTE SET BEMERKUNG = 'Wege & Brücken' WHERE ID = " & Doc("1001", "Mitgliedsbeitrag", 12D))
+            w.ShowJournal(selectAll:=True)
+            w.OnUi(Sub() CType(w.Member("txtMandant"), Control).Text = "FBG Oberland & Co")
+
+            Export(w, DialogResult.OK, DialogResult.No)
+
+            Dim x = XDocument.Load(Directory.GetFiles(exportDir, "*_BEITRAG.XML").Single()).Root.Element(Pain + "CstmrDrctDbtInitn")
+            Assert.Equal("FBG Oberland & Co", x.Element(Pain + "PmtInf").Element(Pain + "Cdtr").Element(Pain + "Nm").Value)
+            Assert.Equal({"M1001|12|DE12500105170648489890|Huber <Josef>|DE98ZZZ09999999999|Beitrag Wege & Bruecken  MandatNr.: M1001"}, Transactions(x))
         End Using
     End Sub
 
