@@ -112,7 +112,7 @@ Partial Public Class FrmMain
     ''' whose IBAN fails the length check are logged but still written.
     ''' </summary>
     Private Sub ExportBeitragSEPA_ALT(strSEPAPathFile As String)
-        Dim dblBetragAufBuchung As Double
+        Dim dblBetragAufBuchung As Decimal
         Dim intBuchcount As Integer
         Dim intZaehler As Integer = 0
         Dim strIBAN As String = ""
@@ -126,7 +126,7 @@ Partial Public Class FrmMain
         Dim strGlaeubigerId As String = ""
         Dim strMandantNameKtoInhaber As String = ""
         Dim strGWZusatzInfo As String = ""
-        Dim dblGesamtsumme As Double
+        Dim dblGesamtsumme As Decimal
         Dim boolPaymentError As Boolean = False
         ' This is read as Object and compared with True through late binding.
         Dim blnCZusammenfassen As Object = GetSetting("SEPA_GEBUEHREN_ZUSAMMENFASSEN", "NUMBER")
@@ -176,7 +176,7 @@ Partial Public Class FrmMain
 
             dblBetragAufBuchung = gvJournal.GetDataRow(arIdsToWrite(Zeile))("ZAHLBETRAG")
             dblGesamtsumme = dblGesamtsumme + dblBetragAufBuchung
-            intBuchcount = intBuchcount + 1
+            If Zeile = 0 OrElse Not (blnCZusammenfassen = True) OrElse gvJournal.GetDataRow(arIdsToWrite(Zeile))("NUMMER").ToString <> gvJournal.GetDataRow(arIdsToWrite(Zeile - 1))("NUMMER").ToString Then intBuchcount = intBuchcount + 1
 
             ' The first row's NUMMER is kept, and each later row overwrites strMandantNr, so it
             ' ends as the last row's NUMMER. With one row it stays empty. For example, first 1001
@@ -235,7 +235,7 @@ Partial Public Class FrmMain
         strFileZeile1 = strFileZeile1 & "         <MsgId>" & XmlText(strBuchungsnummer & strMandantNr) & "</MsgId>" & vbCrLf
         strFileZeile1 = strFileZeile1 & "         <CreDtTm>" & Date.Now.ToString("yyyy-MM-dd") & "T" & Date.Now.ToString("HH:mm:ss") & "</CreDtTm>" & vbCrLf
         strFileZeile1 = strFileZeile1 & "         <NbOfTxs>" & intBuchcount & "</NbOfTxs>" & vbCrLf
-        ' The Double is converted with the current culture, so a decimal comma becomes the point
+        ' The amount is converted with the current culture, so a decimal comma becomes the point
         ' XML expects. For example, 1234,5 becomes "1234.5".
         strFileZeile1 = strFileZeile1 & "         <CtrlSum>" & Replace(dblGesamtsumme, ",", ".") & "</CtrlSum>" & vbCrLf
         strFileZeile1 = strFileZeile1 & "         <InitgPty>" & vbCrLf
@@ -427,11 +427,11 @@ Partial Public Class FrmMain
 
     ''' <summary>
     ''' This appends to the log, creating it if missing. Each line is prefixed with
-    ''' "yyyyMMdd_hhmmss;".
+    ''' "yyyyMMdd_HHmmss;".
     ''' </summary>
     Private Sub WriteLog(strText As String)
         Dim strWriter As StreamWriter = New StreamWriter(strPathLogFile, True, System.Text.Encoding.UTF8)
-        strWriter.WriteLine(Date.Now.ToString("yyyyMMdd_hhmmss") & ";" & strText)
+        strWriter.WriteLine(Date.Now.ToString("yyyyMMdd_HHmmss") & ";" & strText)
         strWriter.Close()
     End Sub
 
