@@ -23,13 +23,14 @@ Partial Public Class FrmMain
 
     ''' <summary>
     ''' Writes one pain.008.001.02 direct-debit document for the selected grid rows whose
-    ''' ZAHLART is BANKEINZUG. The file is opened in append mode, so any content already at
-    ''' strSEPAPathFile is kept and this document follows it.
+    ''' ZAHLART is BANKEINZUG. The file is opened for writing, so any content already at
+    ''' strSEPAPathFile is replaced by this document.
     ''' </summary>
     Private Sub ExportBeitragSEPA_ALT(strSEPAPathFile As String)
 
         Dim dblZahlbetrag As Double
         Dim iTXCounter As Integer
+        Dim iTXAnzahl As Integer
         Dim strZahlwegBez As String = ""
         Dim strIBAN As String = ""
         Dim strBIC As String = ""
@@ -118,6 +119,7 @@ Partial Public Class FrmMain
                 dblSumme = dblSumme + dblZahlbetrag
 
                 iTXCounter = iTXCounter + 1
+                If Not (iGebuehren = -1 AndAlso intKMEUR > 0 AndAlso gvJournal.GetDataRow(CInt(arlDataRows(intKMEUR)))("NUMMER").ToString = gvJournal.GetDataRow(CInt(arlDataRows(intKMEUR - 1)))("NUMMER").ToString) Then iTXAnzahl = iTXAnzahl + 1
                 ' The first row's NUMMER stays in strBookingID, and each later row overwrites
                 ' strRECHNUNGSNR. For rows 1001…1050 the MsgId becomes "10011050" and the
                 ' PmtInfId "LS0010011050". With a single row, strRECHNUNGSNR stays "".
@@ -156,7 +158,7 @@ Partial Public Class FrmMain
                 WriteLog("Es sind " & intServiceCharges & " Fehler von gesamt " & iTXCounter & " Buchungen aufgetreten. Kontrollsumme: EUR " & dblSumme)
             End If
 
-            Dim file As StreamWriter = New StreamWriter(strSEPAPathFile, True, System.Text.Encoding.UTF8)
+            Dim file As StreamWriter = New StreamWriter(strSEPAPathFile, False, System.Text.Encoding.UTF8)
 
             strOpenXMLEnd = "<?xml version=""1.0"" encoding=""UTF-8""?>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "<Document xmlns=""urn:iso:std:iso:20022:tech:xsd:pain.008.001.02"" xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xsi:schemaLocation=""urn:iso:std:iso:20022:tech:xsd:pain.008.001.02 pain.008.001.02.xsd"">" & vbCrLf
@@ -164,21 +166,20 @@ Partial Public Class FrmMain
             strOpenXMLEnd = strOpenXMLEnd & "     <GrpHdr>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "         <MsgId>" & strBookingID & strRECHNUNGSNR & "</MsgId>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "         <CreDtTm>" & DateTime.Now.ToString("yyyy-MM-dd") & "T" & DateTime.Now.ToString("HH:mm:ss") & "</CreDtTm>" & vbCrLf
-            strOpenXMLEnd = strOpenXMLEnd & "         <NbOfTxs>" & iTXCounter & "</NbOfTxs>" & vbCrLf
-            ' Converting the Double uses the current culture, so a German decimal comma is
-            ' swapped for the dot XML requires: 12,5 becomes "12.5". No fixed number of
-            ' decimals is forced.
-            strOpenXMLEnd = strOpenXMLEnd & "         <CtrlSum>" & Replace(dblSumme, ",", ".") & "</CtrlSum>" & vbCrLf
+            strOpenXMLEnd = strOpenXMLEnd & "         <NbOfTxs>" & iTXAnzahl & "</NbOfTxs>" & vbCrLf
+            ' The Double is formatted with the invariant culture and two decimals, giving
+            ' the dot XML requires: 12,5 becomes "12.50".
+            strOpenXMLEnd = strOpenXMLEnd & "         <CtrlSum>" & dblSumme.ToString("0.00", System.Globalization.CultureInfo.InvariantCulture) & "</CtrlSum>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "         <InitgPty>" & vbCrLf
-            strOpenXMLEnd = strOpenXMLEnd & "               <Nm>" & strEmpfaenger & "</Nm>" & vbCrLf
+            strOpenXMLEnd = strOpenXMLEnd & "               <Nm>" & System.Security.SecurityElement.Escape(strEmpfaenger) & "</Nm>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "         </InitgPty>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "     </GrpHdr>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "     <PmtInf>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "         <PmtInfId>LS00" & strBookingID & strRECHNUNGSNR & "</PmtInfId>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "         <PmtMtd>DD</PmtMtd>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "         <BtchBookg>true</BtchBookg>" & vbCrLf
-            strOpenXMLEnd = strOpenXMLEnd & "         <NbOfTxs>" & iTXCounter & "</NbOfTxs>" & vbCrLf
-            strOpenXMLEnd = strOpenXMLEnd & "         <CtrlSum>" & Replace(dblSumme, ",", ".") & "</CtrlSum>" & vbCrLf
+            strOpenXMLEnd = strOpenXMLEnd & "         <NbOfTxs>" & iTXAnzahl & "</NbOfTxs>" & vbCrLf
+            strOpenXMLEnd = strOpenXMLEnd & "         <CtrlSum>" & dblSumme.ToString("0.00", System.Globalization.CultureInfo.InvariantCulture) & "</CtrlSum>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "         <PmtTpInf>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "             <SvcLvl>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "                 <Cd>SEPA</Cd>" & vbCrLf
@@ -191,7 +192,7 @@ Partial Public Class FrmMain
             strOpenXMLEnd = strOpenXMLEnd & "         </PmtTpInf>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "         <ReqdColltnDt>" & CDate(dtFaellig).ToString("yyyy-MM-dd") & "</ReqdColltnDt>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "         <Cdtr>" & vbCrLf
-            strOpenXMLEnd = strOpenXMLEnd & "             <Nm>" & strEmpfaenger & "</Nm>" & vbCrLf
+            strOpenXMLEnd = strOpenXMLEnd & "             <Nm>" & System.Security.SecurityElement.Escape(strEmpfaenger) & "</Nm>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "         </Cdtr>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "         <CdtrAcct>" & vbCrLf
             strOpenXMLEnd = strOpenXMLEnd & "             <Id>" & vbCrLf
@@ -264,7 +265,7 @@ Partial Public Class FrmMain
                 ' EndToEndId and MndtId are both the NUMMER, cut to 35 characters.
                 strSEPAString = strSEPAString & "                                <EndToEndId>" & Strings.Left(gvJournal.GetDataRow(CInt(arlDataRows(intKMEUR)))("NUMMER").ToString, 35) & "</EndToEndId>" & vbCrLf
                 strSEPAString = strSEPAString & "                            </PmtId>" & vbCrLf
-                strSEPAString = strSEPAString & "                            <InstdAmt Ccy=""EUR"">" & Replace(dblZahlbetrag, ",", ".") & "</InstdAmt>" & vbCrLf
+                strSEPAString = strSEPAString & "                            <InstdAmt Ccy=""EUR"">" & dblZahlbetrag.ToString("0.00", System.Globalization.CultureInfo.InvariantCulture) & "</InstdAmt>" & vbCrLf
                 strSEPAString = strSEPAString & "                            <DrctDbtTx>" & vbCrLf
                 strSEPAString = strSEPAString & "                                <MndtRltdInf>" & vbCrLf
                 strSEPAString = strSEPAString & "                                    <MndtId>" & Strings.Left(gvJournal.GetDataRow(CInt(arlDataRows(intKMEUR)))("NUMMER").ToString, 35) & "</MndtId>" & vbCrLf
@@ -298,7 +299,7 @@ Partial Public Class FrmMain
                 strSEPAString = strSEPAString & "                                </Id>" & vbCrLf
                 strSEPAString = strSEPAString & "                            </DbtrAcct>" & vbCrLf
                 strSEPAString = strSEPAString & "                            <RmtInf>" & vbCrLf
-                strSEPAString = strSEPAString & "                                <Ustrd>" & strSummary & "</Ustrd>" & vbCrLf
+                strSEPAString = strSEPAString & "                                <Ustrd>" & System.Security.SecurityElement.Escape(strSummary) & "</Ustrd>" & vbCrLf
                 strSEPAString = strSEPAString & "                            </RmtInf>" & vbCrLf
                 strSEPAString = strSEPAString & "         </DrctDbtTxInf>" & vbCrLf
 
@@ -383,11 +384,11 @@ Partial Public Class FrmMain
 
     ''' <summary>
     ''' The log file is opened, appended to and closed on every call. If it is missing, it is
-    ''' created again. "hh" is the 12-hour clock, so 14:05:09 is logged as 020509.
+    ''' created again. "HH" is the 24-hour clock, so 14:05:09 is logged as 140509.
     ''' </summary>
     Private Sub WriteLog(strText As String)
         Dim file As StreamWriter = New StreamWriter(strPathLogFile, True, System.Text.Encoding.UTF8)
-        file.WriteLine(DateTime.Now.ToString("yyyyMMdd_hhmmss") & ";" & strText)
+        file.WriteLine(DateTime.Now.ToString("yyyyMMdd_HHmmss") & ";" & strText)
         file.Close()
 
     End Sub
