@@ -196,7 +196,7 @@ Partial Public Class FrmMain
             ' Integer.MinValue means no row matched.
             If SelID Then
                 Dim rowHandle As Integer
-                rowHandle = .LocateByDisplayText(rowHandle, gvJournal.Columns("ID"), CStr(SelID))
+                rowHandle = .LocateByDisplayText(rowHandle, .Columns("ID"), CStr(SelID))
                 If Not rowHandle = Integer.MinValue Then .FocusedRowHandle = rowHandle
             End If
 
@@ -246,7 +246,7 @@ Partial Public Class FrmMain
         Dim info As GridHitInfo = gvBMD.CalcHitInfo(pt)
         Dim buttonBounds As Rectangle = GetColumnHeaderBounds(info.Column)
         buttonBounds = GetButtonBoundsByHeaderBounds(buttonBounds)
-        If buttonBounds.Contains(pt) Then
+        If buttonBounds.Contains(pt) AndAlso info.Column.FieldName = "EDIT" Then
             gvBMD.AddNewRow()
         End If
     End Sub
@@ -365,20 +365,21 @@ Partial Public Class FrmMain
 
         ' Opens in append mode under a fixed name, so each export adds to the same
         ' Kostenstellen.csv.
-        Dim objWriter As New StreamWriter(strPfad, True, Encoding.UTF8)
+        Using objWriter As New StreamWriter(strPfad, True, Encoding.UTF8)
 
 
-        ' Only the first column of each result row is written, so the procedure must return
-        ' complete CSV lines.
-        Dim dtExport As DataTable = Table("exec [cust_wfp_FIBU_ADDISON_Umsetzung_Export]")
+            ' Only the first column of each result row is written, so the procedure must return
+            ' complete CSV lines.
+            Dim dtExport As DataTable = Table("exec [cust_wfp_FIBU_ADDISON_Umsetzung_Export]")
 
-        For i = 0 To dtExport.Rows.Count - 1
-            objWriter.WriteLine(dtExport.Rows(i)(0).ToString)
-        Next
+            For i = 0 To dtExport.Rows.Count - 1
+                objWriter.WriteLine(dtExport.Rows(i)(0).ToString)
+            Next
 
-        dtExport = Nothing
+            dtExport = Nothing
 
-        objWriter.Close()
+            objWriter.Close()
+        End Using
 
 
     End Sub
@@ -403,18 +404,19 @@ Partial Public Class FrmMain
         ' name, and the second appends to it.
         strPfad += Date.Now.ToString("yyyyMMdd_HHmmss") & "_Adressen.csv"
 
-        Dim objWriter As New StreamWriter(strPfad, True, Encoding.UTF8)
+        Using objWriter As New StreamWriter(strPfad, True, Encoding.UTF8)
 
-        Dim dtExport As DataTable = Table("exec [cust_wfp_FIBU_ADDISON_DebiKredi]")
+            Dim dtExport As DataTable = Table("exec [cust_wfp_FIBU_ADDISON_DebiKredi]")
 
-        For i = 0 To dtExport.Rows.Count - 1
+            For i = 0 To dtExport.Rows.Count - 1
 
-            objWriter.WriteLine(dtExport.Rows(i)(0).ToString)
+                objWriter.WriteLine(dtExport.Rows(i)(0).ToString)
 
-        Next
+            Next
 
-        dtExport = Nothing
-        objWriter.Close()
+            dtExport = Nothing
+            objWriter.Close()
+        End Using
 
     End Sub
 
@@ -490,6 +492,7 @@ Partial Public Class FrmMain
         Dim alleSelectedBeitr As List(Of DevExpress.XtraTreeList.Nodes.TreeListNode) = tlRechJournal.GetAllCheckedNodes
 
         For Each selectedBeitrag As DevExpress.XtraTreeList.Nodes.TreeListNode In alleSelectedBeitr
+            If selectedBeitrag.Level = 0 Then Continue For
             Beitragsart = selectedBeitrag.Tag
             AdrID = selectedBeitrag(0).ToString
             InsertBeitragInWFP32Table("0" & Beitragsart, AdrID, ErstellenFuerZahlart)
