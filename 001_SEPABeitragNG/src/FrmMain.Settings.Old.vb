@@ -104,7 +104,7 @@ Partial Public Class FrmMain
         ' SelID 0 means the focused row is left as is. Otherwise the row whose ID shows SelID is
         ' searched for.
         If SelID <> 0 Then
-            OCRow = gvBMD.LocateByDisplayText(OCRow, gvJournal.Columns("ID"), SelID)
+            OCRow = gvBMD.LocateByDisplayText(OCRow, gvBMD.Columns("ID"), SelID)
             ' Int32.MinValue is the result when no row matched, and then the focus is not changed.
             If OCRow <> Int32.MinValue Then
                 gvBMD.FocusedRowHandle = OCRow
@@ -155,7 +155,7 @@ Partial Public Class FrmMain
         Dim hi As GridHitInfo = gvBMD.CalcHitInfo(mousePosition)
         ' When no column is hit, GetColumnHeaderBounds returns an empty rectangle, so Contains is
         ' false and no row is added.
-        If GetButtonBoundsByHeaderBounds(Me.GetColumnHeaderBounds(hi.Column)).Contains(mousePosition) Then
+        If hi.Column IsNot Nothing AndAlso hi.Column.FieldName = "EDIT" AndAlso GetButtonBoundsByHeaderBounds(Me.GetColumnHeaderBounds(hi.Column)).Contains(mousePosition) Then
             gvBMD.AddNewRow()
         End If
     End Sub
@@ -320,7 +320,7 @@ Partial Public Class FrmMain
 
         ' The timestamp in the name gives each address export its own file, so earlier exports are
         ' kept.
-        strPfad = PfadFibu & Now.ToString("yyyyMMdd_hhmmss") & "_" & "Adressen" & ".csv"
+        strPfad = PfadFibu & Now.ToString("yyyyMMdd_HHmmss") & "_" & "Adressen" & ".csv"
         strFile = New IO.StreamWriter(strPfad, True, Encoding.UTF8)
 
         dtTmp = C_Data.Table("exec [cust_wfp_FIBU_ADDISON_DebiKredi]")
@@ -361,19 +361,21 @@ Partial Public Class FrmMain
         End If
 
         Dim alleSelectedBeitr As List(Of DevExpress.XtraTreeList.Nodes.TreeListNode) = tlRechJournal.GetAllCheckedNodes
+        Dim BeitragsartGefunden As Boolean = False
 
         For Each selectedBeitrag As DevExpress.XtraTreeList.Nodes.TreeListNode In alleSelectedBeitr
             Beitragsart = selectedBeitrag.Tag
+            If Beitragsart <> "" Then BeitragsartGefunden = True
             AdrID = selectedBeitrag(0).ToString
             InsertBeitragInWFP32Table("0" & Beitragsart, AdrID, ErstellenFuerZahlart)
             ' The grid is reloaded after every single insert, not once at the end.
             RefreshGrid(0)
         Next
 
-        ' Beitragsart keeps the Tag of the last checked node. It is still empty when no node was
-        ' checked or when that last Tag was empty, and then SetBelegNummern is skipped, even
-        ' though any earlier inserts have already run.
-        If Beitragsart = "" Then
+        ' BeitragsartGefunden is set when any checked node has a nonempty Tag. It stays False when
+        ' no node was checked or when every Tag was empty, and then SetBelegNummern is skipped,
+        ' even though any inserts have already run.
+        If Not BeitragsartGefunden Then
             MsgBox("Es wurde kein Beitragstyp ausgewählt.")
             Exit Sub
         End If
