@@ -123,7 +123,7 @@ Partial Public Class FrmMain
     End Sub
 
     Private Sub tlRechJournal_Click(sender As Object, e As EventArgs) Handles tlRechJournal.Click
-        If gvBMD.RowCount > 0 Then
+        If gvBMD.RowCount > 0 AndAlso gvBMD.GetSelectedRows().Length > 0 Then
             Dim iID_FBG As Integer
             iID_FBG = gvBMD.GetRowCellValue(gvBMD.GetSelectedRows()(0), "ID")
             If iID_FBG > 0 Then
@@ -230,6 +230,7 @@ Partial Public Class FrmMain
     Private Sub ExportPDF()
         Dim strReportTemplate = ""
         ' Needs a selected FBG row, whose NUMMER goes into every per-document file name.
+        If gvBMD.GetSelectedRows().Length = 0 Then Exit Sub
         Dim strNumber As String = gvBMD.GetRowCellValue(gvBMD.GetSelectedRows()(0), "NUMMER")
         Dim Jahr As String = deMonthYear.DateTime.Year
         If gvJournal.GetSelectedRows().Count = 0 Then Exit Sub
@@ -243,6 +244,9 @@ Partial Public Class FrmMain
             If myFile.Exists Then
                 strReportTemplate = CStr(bbiPreview.Tag)
             Else
+                Me.Cursor = Cursors.Default
+                prgBar.Visible = False
+                lblStatus.Visible = False
                 Exit Sub
             End If
         End If
@@ -255,6 +259,9 @@ Partial Public Class FrmMain
             Dim aryFbgNummer = Split(strInSQL, ",")
             If strInSQL = "" Then
                 MsgBox("Sie haben keine Belege markiert.", vbApplicationModal)
+                Me.Cursor = Cursors.Default
+                prgBar.Visible = False
+                lblStatus.Visible = False
                 Exit Sub
             End If
             ' Starts from an empty selection so each file holds only one NUMMER group.
@@ -300,7 +307,7 @@ Partial Public Class FrmMain
                 Next
             Next
         Else
-            ExportPDF_CreateFile(True, "", strReportTemplate, CBool(strBEITRAG_PDF_EINZEL_PRO_BELEG), CBool(blnSEPA_MAIL))
+            ExportPDF_CreateFile(True, "", strReportTemplate, CBool(strSEPA_PDF_IN_DB_SPEICHERN), CBool(blnSEPA_MAIL))
         End If
         lblStatus.Text = ""
         prgBar.Position = 0
@@ -335,6 +342,10 @@ Partial Public Class FrmMain
 
             If (saveFileDialog1.ShowDialog() = DialogResult.OK) Then
                 rep.ExportToPdf(saveFileDialog1.FileName)
+                strBelegNr = Path.GetFileNameWithoutExtension(saveFileDialog1.FileName)
+                saveFileDialog1.InitialDirectory = Path.GetDirectoryName(saveFileDialog1.FileName).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
+            Else
+                Return
             End If
         Else
 
@@ -343,6 +354,7 @@ Partial Public Class FrmMain
                 rep.ExportToPdf(saveFileDialog1.FileName)
             Catch ex As Exception
                 ucMssgBox("Datei konnte nicht gespeichert werden: " & ex.Message, ucMssgBoxTyp.Error, "PDF Export", "")
+                Return
             End Try
 
         End If

@@ -103,6 +103,7 @@ Public Class DocumentTests
             Assert.Equal(2, gesamt.Length)
             Assert.Contains("Huber", gesamt(0))
             Assert.Contains("Maier", gesamt(1))
+            Assert.Equal({"Beitraege_gesamt_" & jahr & ".pdf"}, Scalars(connStr, "SELECT DISTINCT DOC_FILENAME FROM WFP32_DOKUMENTE"))
         End Using
     End Sub
 
