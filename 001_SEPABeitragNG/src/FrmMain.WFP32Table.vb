@@ -230,7 +230,8 @@ Partial Public Class FrmMain
                  						+	( ISNULL( ADR_WB.FLAECHE_WALD,0) * ISNULL( ADR_BEITRAEGE.FLACHENBEIRTRAG,0)) 
                  						End 
                  					 )END) 
-                 				),2) * CASE WHEN ISNULL(T_BEITRAGTYP.BRUTTO,0) = 1 THEN 1 ELSE ((100 + ISNULL(T_MWST.PROZENT,0))/100.00)END,2)) ) as value(BEITRAG)),
+                 				),2) * CASE WHEN ISNULL(T_BEITRAGTYP.BRUTTO,0) = 1 THEN 1 ELSE ((100 + ISNULL(T_MWST.PROZENT,0))/100.00)END,2)),
+                           (round(ISNULL(ADR_BEITRAEGE.MIN_BEITRAG,0) * CASE WHEN ISNULL(T_BEITRAGTYP.BRUTTO,0) = 1 THEN 1 ELSE ((100 + ISNULL(T_MWST.PROZENT,0))/100.00)END,2) )) as value(BEITRAG)),
                  		 BEMERKUNG = T_BEITRAGTYP.LANG + ' für das Jahr ' + cast(" & deMonthYear.DateTime.Year & " as nvarchar(4)),  
                          HEKTAR = ISNULL(ADR_WB.FLAECHE_WALD,0), 
                          MWST_PROZENT = ISNULL(T_MWST.PROZENT,0) 
