@@ -141,6 +141,7 @@ Partial Public Class FrmMain
                     ) AS NEW
                         ON NEW.ID_ADR = WFP32_DOKUMENTE.ID_ADR
                     WHERE WFP32_DOKUMENTE.ID IN (" & _strIDs & ")
+                      AND WFP32_DOKUMENTE.DOC_NUMMER = ''
                     "
                         C_Data.ExecuteSQL(_strSQL)
                         RefreshGrid(0)
