@@ -39,7 +39,7 @@ Partial Public Class FrmMain
                 MsgBox("Sie haben keine Belege markiert.")
             Else
                 If MsgBox("Wollen Sie alle gespeichertn Beiträge wirklich als bezahlt markieren?", MsgBoxStyle.YesNo, "Beiträge für Jahr " & deMonthYear.DateTime.Year & " bezahlt setzen?") = MsgBoxResult.Yes Then
-                    Sql = "update WFP32_DOKUMENTE SET ZAHLDATUM = '" & dtZahldatum.EditValue.ToString & "' " & vbCr & "    from WFP32_DOKUMENTE inner join T_BEITRAGTYP on T_BEITRAGTYP.LANG = WFP32_DOKUMENTE.ART
+                    Sql = "update WFP32_DOKUMENTE SET ZAHLDATUM = '" & CDate(dtZahldatum.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture) & "' " & vbCr & "    from WFP32_DOKUMENTE inner join T_BEITRAGTYP on T_BEITRAGTYP.LANG = WFP32_DOKUMENTE.ART
                                 left join ADR_WB on ADR_WB.ID_ADR = WFP32_DOKUMENTE.ID_ADR
                        where " & IIf(bolFBGZuordnungVorhanden, " ISNULL(ADR_WB.ID_ADR_WBFBG,0) =  " & FBG & " AND ", " ") & "
                          WFP32_DOKUMENTE.ID in (" & strDocIDs & ") 
@@ -132,7 +132,7 @@ Partial Public Class FrmMain
         InitReportsList()
         InitExportTypes()
         Me.TopMost = True
-        Me.WindowState = Me.Focused
+        If Me.WindowState = FormWindowState.Minimized Then Me.WindowState = FormWindowState.Normal
         Me.TopMost = False
     End Sub
 
@@ -191,7 +191,14 @@ Partial Public Class FrmMain
         lblStatus.Visible = True
         If bbiPreview.Tag <> "" Then
             Dim info As New FileInfo(bbiPreview.Tag)
-            If info.Exists Then strPathReports = bbiPreview.Tag Else Exit Sub
+            If info.Exists Then
+                strPathReports = bbiPreview.Tag
+            Else
+                Me.Cursor = Cursors.Default
+                prgBar.Visible = False
+                lblStatus.Visible = False
+                Exit Sub
+            End If
         End If
 
         Dim bolSEPA_PDF_EINZEL_PRO_BELEG = MelriTo.C_Optionen.GetNumber("SEPA_PDF_EINZEL_PRO_BELEG")
@@ -238,7 +245,7 @@ Partial Public Class FrmMain
                 Next
             Next
         Else
-            ExportPDF_CreateFile(True, "", strPathReports, bolSEPA_PDF_EINZEL_PRO_BELEG)
+            ExportPDF_CreateFile(True, "", strPathReports, bolSEPA_PDF_IN_DB_SPEICHERN)
         End If
         lblStatus.Text = ""
         prgBar.Position = 0
@@ -266,6 +273,10 @@ Partial Public Class FrmMain
             dlgSave.FileName = Path.Combine(dlgSave.InitialDirectory, "Beitraege_gesamt_" & deMonthYear.DateTime.Year & ".pdf")
             If dlgSave.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 rep.ExportToPdf(dlgSave.FileName)
+                strBelegNr = Path.GetFileNameWithoutExtension(dlgSave.FileName)
+                dlgSave.InitialDirectory = Path.GetDirectoryName(dlgSave.FileName)
+            Else
+                Exit Sub
             End If
         Else
             dlgSave.FileName = Path.Combine(dlgSave.InitialDirectory, strBelegNr & ".pdf")
@@ -274,6 +285,7 @@ Partial Public Class FrmMain
                 rep.ExportToPdf(dlgSave.FileName)
             Catch ex As Exception
                 MsgBox("Datei konnte nicht gespeichert werden: " & ex.Message)
+                Exit Sub
             End Try
 
         End If
@@ -293,7 +305,7 @@ Partial Public Class FrmMain
 
     Private Sub DokumentImportieren(strDocument As String, strDocumentPath As String)
         Dim sql As String
-        Dim strFileMITPfad As String = strDocumentPath & strDocument
+        Dim strFileMITPfad As String = Path.Combine(strDocumentPath, strDocument)
         Dim file As String = strFileMITPfad
         Dim fs As FileStream = New FileStream(file, FileMode.Open, FileAccess.Read)
         Dim doc(fs.Length - 1) As Byte
