@@ -25,7 +25,12 @@ Partial Public Class FrmMain
         Dim arrErrReturn As System.Collections.ArrayList
         ' Taken from the first selected row of gvBMD, so every file in this run carries the same
         ' number in its name.
-        Dim tmpSEPANr As String = gvBMD.GetRowCellValue(gvBMD.GetSelectedRows(0), "NUMMER")
+        Dim arrBMDRows As Integer() = gvBMD.GetSelectedRows
+        If arrBMDRows.Length = 0 Then
+            C_MssgBox.Meldung("FE-GL-01", ucMssgBoxTyp.Critical, "", "")
+            Exit Sub
+        End If
+        Dim tmpSEPANr As String = gvBMD.GetRowCellValue(arrBMDRows(0), "NUMMER")
         Dim strYear As String = deMonthYear.DateTime.Year
         Dim errRechna As Integer = 0
 
