@@ -19,6 +19,7 @@ Public Class RibbonForm
         ObtaTro.C_RepSharedData.ID_ACL = MelriTo.C_SharedData.ID_ACL
 
         Dim tempRep As New ObtaTro.R_CustAddon(strReportTemplate, 0, ModuleID, False)
+        Return tempRep
 
     End Function
 
