@@ -100,9 +100,9 @@ Partial Public Class FrmMain
 
                 strBankverbindung = txtGlaubID.Text
             End If
-            If (gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("ZAHLBETRAG").ToString.Replace(" ", "").Length <> 22 And gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("ZAHLBETRAG").ToString.PadLeft(2) = "DE") Or (gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("ZAHLBETRAG").ToString.Replace(" ", "").Length <> 20 And gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("ZAHLBETRAG").ToString.PadLeft(2) = "AT") Or (gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("ZAHLBETRAG").ToString.Replace(" ", "").Length <> 21 And gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("ZAHLBETRAG").ToString.PadLeft(2) = "CH") Or gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("ZAHLBETRAG").ToString.Replace(" ", "").Length = 0 Then
+            If (gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("IBAN").ToString.Replace(" ", "").Length <> 22 And Microsoft.VisualBasic.Left(gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("IBAN").ToString.Replace(" ", ""), 2) = "DE") Or (gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("IBAN").ToString.Replace(" ", "").Length <> 20 And Microsoft.VisualBasic.Left(gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("IBAN").ToString.Replace(" ", ""), 2) = "AT") Or (gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("IBAN").ToString.Replace(" ", "").Length <> 21 And Microsoft.VisualBasic.Left(gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("IBAN").ToString.Replace(" ", ""), 2) = "CH") Or gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("IBAN").ToString.Replace(" ", "").Length = 0 Then
                 ' ZH Bankeinzug  
-                WriteLog(gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("NUMMER").ToString & " " & gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("NAME").ToString & " " & gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("VORNAME").ToString & " IBAN hat nicht die erforderliche Länge. " & gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("ZAHLBETRAG").ToString.Replace(" ", ""))
+                WriteLog(gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("NUMMER").ToString & " " & gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("NAME").ToString & " " & gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("VORNAME").ToString & " IBAN hat nicht die erforderliche Länge. " & gvJournal.GetDataRow(CInt(COLclm.Item(intRow)))("IBAN").ToString.Replace(" ", ""))
                 intCountFehler = intCountFehler + 1
                 bolFehler = True
             End If
@@ -223,7 +223,7 @@ Partial Public Class FrmMain
             strFile = strFile & "                                </FinInstnId>" & vbCrLf
             strFile = strFile & "                            </DbtrAgt>" & vbCrLf
             strFile = strFile & "                            <Dbtr>" & vbCrLf
-            strFile = strFile & "                                <Nm>" & strNameAn & "</Nm>" & vbCrLf
+            strFile = strFile & "                                <Nm>" & System.Security.SecurityElement.Escape(strNameAn) & "</Nm>" & vbCrLf
             strFile = strFile & "                            </Dbtr>" & vbCrLf
             strFile = strFile & "                            <DbtrAcct>" & vbCrLf
             strFile = strFile & "                                <Id>" & vbCrLf
@@ -231,7 +231,7 @@ Partial Public Class FrmMain
             strFile = strFile & "                                </Id>" & vbCrLf
             strFile = strFile & "                            </DbtrAcct>" & vbCrLf
             strFile = strFile & "                            <RmtInf>" & vbCrLf
-            strFile = strFile & "                                <Ustrd>" & strVerwendungszweck & "</Ustrd>" & vbCrLf
+            strFile = strFile & "                                <Ustrd>" & System.Security.SecurityElement.Escape(strVerwendungszweck) & "</Ustrd>" & vbCrLf
             strFile = strFile & "                            </RmtInf>" & vbCrLf
             strFile = strFile & "         </DrctDbtTxInf>" & vbCrLf
 
@@ -240,9 +240,9 @@ Partial Public Class FrmMain
 
         Dim objStreamWriter As StreamWriter
         Try
-            ' Opens in append mode. An existing file at this path is extended, not replaced. If
+            ' Opens in overwrite mode. An existing file at this path is replaced, not extended. If
             ' opening fails, the method returns before any payment date is set.
-            objStreamWriter = New StreamWriter(strSEPAPathFile, True, Encoding.UTF8)
+            objStreamWriter = New StreamWriter(strSEPAPathFile, False, Encoding.UTF8)
         Catch ex As Exception
             MsgBox("Fehler beim Export: " & ex.Message)
             Exit Sub
@@ -258,10 +258,10 @@ Partial Public Class FrmMain
         strHeader = strHeader & "         <MsgId>" & strMessageID & strMessageID1 & "</MsgId>" & vbCrLf
         ' Local time without a time-zone offset.
         strHeader = strHeader & "         <CreDtTm>" & Date.Now.ToString("yyyy-MM-dd") & "T" & Date.Now.ToString("HH:mm:ss") & "</CreDtTm>" & vbCrLf
-        strHeader = strHeader & "         <NbOfTxs>" & intCountTxs & "</NbOfTxs>" & vbCrLf
+        strHeader = strHeader & "         <NbOfTxs>" & intCountPmtInf & "</NbOfTxs>" & vbCrLf
         strHeader = strHeader & "         <CtrlSum>" & Replace(Math.Round(dlbKontrollSumme, 2), ",", ".") & "</CtrlSum>" & vbCrLf
         strHeader = strHeader & "         <InitgPty>" & vbCrLf
-        strHeader = strHeader & "               <Nm>" & strNameVon & "</Nm>" & vbCrLf
+        strHeader = strHeader & "               <Nm>" & System.Security.SecurityElement.Escape(strNameVon) & "</Nm>" & vbCrLf
         strHeader = strHeader & "         </InitgPty>" & vbCrLf
         strHeader = strHeader & "     </GrpHdr>" & vbCrLf
         strHeader = strHeader & "     <PmtInf>" & vbCrLf
@@ -269,8 +269,8 @@ Partial Public Class FrmMain
         strHeader = strHeader & "         <PmtMtd>DD</PmtMtd>" & vbCrLf
         strHeader = strHeader & "         <BtchBookg>true</BtchBookg>" & vbCrLf
 
-        ' This counts written transactions, so after merging it can be lower than the GrpHdr
-        ' NbOfTxs, which counts every selected row. CtrlSum is the same sum in both places.
+        ' This counts written transactions, the same count as the GrpHdr NbOfTxs. CtrlSum is
+        ' the same sum in both places.
         strHeader = strHeader & "         <NbOfTxs>" & intCountPmtInf & "</NbOfTxs>" & vbCrLf
         strHeader = strHeader & "         <CtrlSum>" & Replace(Math.Round(dlbKontrollSumme, 2), ",", ".") & "</CtrlSum>" & vbCrLf
         strHeader = strHeader & "         <PmtTpInf>" & vbCrLf
@@ -285,7 +285,7 @@ Partial Public Class FrmMain
         strHeader = strHeader & "         </PmtTpInf>" & vbCrLf
         strHeader = strHeader & "         <ReqdColltnDt>" & datFaellig.ToString("yyyy-MM-dd") & "</ReqdColltnDt>" & vbCrLf
         strHeader = strHeader & "         <Cdtr>" & vbCrLf
-        strHeader = strHeader & "             <Nm>" & strNameVon & "</Nm>" & vbCrLf
+        strHeader = strHeader & "             <Nm>" & System.Security.SecurityElement.Escape(strNameVon) & "</Nm>" & vbCrLf
         strHeader = strHeader & "         </Cdtr>" & vbCrLf
         strHeader = strHeader & "         <CdtrAcct>" & vbCrLf
         strHeader = strHeader & "             <Id>" & vbCrLf
@@ -351,14 +351,14 @@ Partial Public Class FrmMain
             Dim rDesignerController As DevExpress.XtraReports.UserDesigner.XRDesignMdiController = rDesigner.DesignRibbonForm.DesignMdiController
 
             AddHandler bbi.ItemClick, Sub()
-                                          rDesignerController.AddNewReportDesigner()
+                                          rDesigner.ShowRibbonDesignerDialog()
                                       End Sub
 
             rpg.ItemLinks.Add(bbi)
 
 
             ' The edit group is inserted before the last group of the first ribbon page. Its
-            ' button opens a new designer tab for this report.
+            ' button opens the designer for this report.
             printTool.PreviewRibbonForm.Ribbon.Pages(0).Groups.Insert(printTool.PreviewRibbonForm.Ribbon.Pages(0).Groups.Count - 1, rpg)
 
             printTool.ShowRibbonPreviewDialog()
