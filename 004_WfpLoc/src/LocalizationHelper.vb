@@ -19,6 +19,7 @@ Partial Public Class C_Loc
       Select Case value
         Case "CZ", "PL", "IT", "NL", "BA", "RS", "HR", "SI", "BG", "FR", "GB"
           _Language = value
+          StringTable = _Language
         ' Any unlisted code, including "MK", falls back to "DE" and resets the string table.
         Case Else
           _Language = "DE"
