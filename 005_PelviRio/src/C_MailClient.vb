@@ -171,14 +171,14 @@ Public Class C_MailClient
                 attachmentSizeItem = FileLen(filepathItem) / 1024
                 Dim modItem = False
                 ' A file reaching the limit on its own, or one that would push the running total
-                ' to the limit, starts a new mail. Files that do not exist are dropped from every
-                ' part.
+                ' to the limit, starts a new mail unless the current one is still empty. Files that
+                ' do not exist are dropped from every part.
                 If attachmentSizeItem >= mailMaxEmailSizeByte Then
                     modItem = True
                 ElseIf attachmentSize + attachmentSizeItem >= mailMaxEmailSizeByte Then
                     modItem = True
                 End If
-                If modItem Then
+                If modItem AndAlso mailAttachemntList.Item(mailAttachemntList.Count - 1).MailAttachment.Count > 0 Then
                     ' neue Email erstellen
                     newItem = mDataItem.CopyValues
                     newItem.MailAttachment = New List(Of String)
@@ -309,8 +309,6 @@ Public Class C_MailClient
             If _mailData.MailEmlFilePath <> "" Then
                 SaveMsgFile(msg, _mailData.MailEmlFilePath, False)
             End If
-            msg.Dispose()
-            client.Dispose()
             Send_Client_Net = True
             CleaErrors()
         Catch _SMTPEx As System.Net.Mail.SmtpException
@@ -319,6 +317,9 @@ Public Class C_MailClient
         Catch ex As Exception
             AddErrorMsg("Net. Fehler: " & vbNewLine & vbNewLine & ex.ToString)
             RaiseEvent OnEmailSended(_mailData, False, ex.Message)
+        Finally
+            msg.Dispose()
+            client.Dispose()
         End Try
 
     End Function
@@ -402,7 +403,7 @@ Public Class C_MailClient
         ' copy below is written from msg rather than from the MIME message.
         Dim message As MimeMessage = MimeMessage.CreateFromMailMessage(msg)
 
-        Using client = New MailKit.Net.Smtp.SmtpClient()
+        Using client = New MailKit.Net.Smtp.SmtpClient(), mailMsg As MailMessage = msg
             If _mailSettings.SmtpDomain <> "" Then client.LocalDomain = _mailSettings.SmtpDomain
             Try
                 ' SecureSocketOptions.Auto lets MailKit choose SSL or STARTTLS from the port and
