@@ -20,6 +20,9 @@ Public Class C_WebDav
                 New Net.Http.Headers.AuthenticationHeaderValue(
                     "Basic", Convert.ToBase64String(Text.Encoding.UTF8.GetBytes($"{strUser}:{strPsw}")))
         _clientWebDav = New WebDav.WebDavClient(httpClient)
+        Dim ocsHttpClient As New Net.Http.HttpClient With {.BaseAddress = New Uri(strUrlBase)}
+        ocsHttpClient.DefaultRequestHeaders.Authorization = httpClient.DefaultRequestHeaders.Authorization
+        _clientOCS = New RestClient(ocsHttpClient)
     End Sub
 
     Private Function GetOcsPath(service As String, action As String) As String
@@ -187,12 +190,18 @@ Public Class C_WebDav
     End Sub
 
     Public Async Sub UploadFile(uploadUrlPath As String, filePath As String)
-        Dim response As WebDav.WebDavResponse =
-                Await _clientWebDav.PutFile($"{strUser}/{uploadUrlPath}/{IO.Path.GetFileName(filePath)}",
-                                     IO.File.OpenRead(filePath))
-        If response.IsSuccessful Then
+        If Await PutFileAsync(uploadUrlPath, filePath) Then
         End If
     End Sub
+
+    Private Async Function PutFileAsync(uploadUrlPath As String, filePath As String) As Task(Of Boolean)
+        Using fileStream = IO.File.OpenRead(filePath)
+            Dim response As WebDav.WebDavResponse =
+                    Await _clientWebDav.PutFile($"{strUser}/{uploadUrlPath}/{IO.Path.GetFileName(filePath)}",
+                                         fileStream)
+            Return response.IsSuccessful
+        End Using
+    End Function
 
     Public Async Sub ListOpenRemoteShare()
         With _clientOCS
@@ -267,6 +276,9 @@ Public Class C_WebDav
             request.AddParameter("format", "xml")
             Dim response = Await .ExecuteAsync(request)
             Dim content As String = response.Content
+            If Not response.IsSuccessful OrElse String.IsNullOrEmpty(content) OrElse GetFromDataXML(content, "id") Is Nothing Then
+                Throw New OCSResponseError(response.ErrorMessage, CStr(CInt(response.StatusCode)))
+            End If
             Dim resullt As New OCSTypes.PublicShare() With {
             .ShareId = Convert.ToInt32(GetFromDataXML(content, "id")),
             .Url = GetFromDataXML(content, "url"),
@@ -313,8 +325,7 @@ Public Class C_WebDav
         Dim fileName As String = IO.Path.GetFileNameWithoutExtension(filePath)
         Dim uploadPath As String = fileName & " " & Now.ToString("dd.MM.yyyy HH:mm:ss")
 
-        If Await CreateDir(uploadPath) Then
-            UploadFile(uploadPath, filePath)
+        If Await CreateDir(uploadPath) AndAlso Await PutFileAsync(uploadPath, filePath) Then
 
             Dim publicShare = Await ShareWithLink("/" & uploadPath, 31, "", OcsBoolParam.False)
 
