@@ -181,7 +181,7 @@ Public Class c_format
         End If
 
         If IsNumeric(l_aTime(0)) And IsNumeric(l_aTime(1)) And IsNumeric(l_aTime(2)) Then
-            If l_aTime(0) <= 24 And l_aTime(1) <= 60 And l_aTime(2) <= 60 Then
+            If l_aTime(0) < 24 And l_aTime(1) < 60 And l_aTime(2) < 60 Then
                 TransTime_toSQL = String.Format("CONVERT(datetime, '{0}:{1}:{2}', 108)", Right("00" & l_aTime(0), 2), Right("00" & l_aTime(1), 2), Right("00" & l_aTime(2), 2))
             End If
         End If
@@ -232,7 +232,7 @@ Public Class c_format
         End If
 
         If IsNumeric(l_aDate(0)) And IsNumeric(l_aDate(1)) And IsNumeric(l_aDate(2)) And IsNumeric(l_aTime(0)) And IsNumeric(l_aTime(1)) And IsNumeric(l_aTime(2)) Then
-            If l_aDate(0) <= 31 And l_aDate(1) <= 12 And l_aDate(2) <= DateTime.MaxValue.Year And l_aTime(0) <= 24 And l_aTime(1) <= 60 And l_aTime(2) <= 60 Then
+            If l_aDate(0) <= 31 And l_aDate(1) <= 12 And l_aDate(2) <= DateTime.MaxValue.Year And l_aTime(0) < 24 And l_aTime(1) < 60 And l_aTime(2) < 60 Then
                 TransDateTime_toSQL = String.Format("CONVERT(datetime, '{0}.{1}.{2} {3}:{4}:{5}', 104)", Right("00" & l_aDate(0), 2), Right("00" & l_aDate(1), 2), Right("0000" & l_aDate(2), 4), Right("00" & l_aTime(0), 2), Right("00" & l_aTime(1), 2), Right("00" & l_aTime(2), 2))
             End If
         End If
@@ -359,8 +359,17 @@ Public Class c_format
     End Function
 
     Public Shared Function XMLRemoveInvalidChars(ByVal text As String) As String
-        Dim validXmlChars As Char() = text.Where(Function(ch) XmlConvert.IsXmlChar(ch)).ToArray()
-        XMLRemoveInvalidChars = New String(validXmlChars)
+        Dim validXmlChars As New List(Of Char)
+        For i As Integer = 0 To text.Length - 1
+            If XmlConvert.IsXmlChar(text(i)) Then
+                validXmlChars.Add(text(i))
+            ElseIf i + 1 < text.Length AndAlso XmlConvert.IsXmlSurrogatePair(text(i + 1), text(i)) Then
+                validXmlChars.Add(text(i))
+                validXmlChars.Add(text(i + 1))
+                i += 1
+            End If
+        Next
+        XMLRemoveInvalidChars = New String(validXmlChars.ToArray())
     End Function
 
     Public Shared Function XMLIsValidString(ByVal text As String) As Boolean
