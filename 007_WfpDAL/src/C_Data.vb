@@ -171,11 +171,11 @@ Public Class C_Data
     Public Shared Function ParBindInt32(nameOfPar As String, ID As Object) As SqlParameter
         Dim _myID As Nullable(Of Integer) = parInt(ID)
 
-        ParBindInt32 = New SqlParameter(nameOfPar, SqlDbType.Int, 10, ParameterDirection.Input, True, 0, 0, nameOfPar, DataRowVersion.Current, _myID)
+        ParBindInt32 = New SqlParameter(nameOfPar, SqlDbType.Int, 10, ParameterDirection.Input, True, 0, 0, nameOfPar, DataRowVersion.Current, If(_myID.HasValue, CObj(_myID.Value), DBNull.Value))
     End Function
     Public Shared Function ParBindSmallInt32(nameOfPar As String, ID As Object) As SqlParameter
         Dim _myID As Nullable(Of Integer) = parInt(ID)
-        ParBindSmallInt32 = New SqlParameter(nameOfPar, SqlDbType.SmallInt, 10, ParameterDirection.Input, True, 0, 0, nameOfPar, DataRowVersion.Current, _myID)
+        ParBindSmallInt32 = New SqlParameter(nameOfPar, SqlDbType.SmallInt, 10, ParameterDirection.Input, True, 0, 0, nameOfPar, DataRowVersion.Current, If(_myID.HasValue, CObj(_myID.Value), DBNull.Value))
     End Function
     Public Shared Function ParBindID(nameOfPar As String, _ID As String) As SqlParameter
         Dim myID As Integer
@@ -202,11 +202,14 @@ Public Class C_Data
                 Then
             strFileName = value
             fs = New System.IO.FileStream(strFileName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-            ' The file length is cast to Integer, so files of 2 GB or more overflow here. An empty
-            ' file gives a zero-length array.
-            ReDim byteArray(CInt(fs.Length) - 1)
-            fs.Read(byteArray, 0, CInt(fs.Length))
-            fs.Close()
+            Try
+                ' The file length is cast to Integer, so files of 2 GB or more overflow here. An empty
+                ' file gives a zero-length array.
+                ReDim byteArray(CInt(fs.Length) - 1)
+                fs.Read(byteArray, 0, CInt(fs.Length))
+            Finally
+                fs.Close()
+            End Try
             ParBindVarBinary = New SqlParameter(nameOfPar, SqlDbType.VarBinary, byteArray.Length, ParameterDirection.Input, True, 0, 0, nameOfPar, DataRowVersion.Current, byteArray)
         ElseIf value Is Nothing OrElse IsDBNull(value) OrElse value.GetType.Name <> "Byte[]" Then
             ParBindVarBinary = New SqlParameter(nameOfPar, SqlDbType.VarBinary, 0, ParameterDirection.Input, True, 0, 0, nameOfPar, DataRowVersion.Current, DBNull.Value)
@@ -247,17 +250,17 @@ Public Class C_Data
         End If
         ParBindDec = New SqlParameter(nameOfPar, SqlDbType.Decimal, Precision, ParameterDirection.Input, True,
                                              Precision, Scale,
-                                             nameOfPar, DataRowVersion.Current, value)
+                                             nameOfPar, DataRowVersion.Current, If(value.HasValue, CObj(value.Value), DBNull.Value))
     End Function
 
     Public Shared Function ParBindDate(nameOfPar As String, value As Nullable(Of DateTime)) As SqlParameter
         ParBindDate = New SqlParameter(nameOfPar, SqlDbType.Date, 0, ParameterDirection.Input, True, 0,
-                                       0, nameOfPar, DataRowVersion.Current, value)
+                                       0, nameOfPar, DataRowVersion.Current, If(value.HasValue, CObj(value.Value), DBNull.Value))
     End Function
 
     Public Shared Function ParBindDateTime(nameOfPar As String, value As Nullable(Of DateTime)) As SqlParameter
         ParBindDateTime = New SqlParameter(nameOfPar, SqlDbType.DateTime, 0, ParameterDirection.Input, True, 0,
-                                       0, nameOfPar, DataRowVersion.Current, If(value = Nothing, DBNull.Value, value))
+                                       0, nameOfPar, DataRowVersion.Current, If(value.HasValue, CObj(value.Value), DBNull.Value))
     End Function
 
     Public Shared Function Table(NameOfStoredProc As String, ByRef Par As SqlParameter()) As DataTable
@@ -470,6 +473,9 @@ Public Class C_Data
 
         cmd = New SqlCommand(strSQL, _myConnection)
         cmd.CommandTimeout = SQLCommandTimeOut
+        If TransactionIsActive = True Then
+            cmd.Transaction = _myTransaction
+        End If
         Using rdr As SqlDataReader = cmd.ExecuteReader()
             rdr.Read()
             If rdr.HasRows Then
