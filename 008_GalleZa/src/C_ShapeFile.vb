@@ -97,7 +97,7 @@ Public Class C_ShapeFile
     ''' </summary>
     Private Function ConvertTo2D(wkt3D As String) As String
         Dim wkt2D As String = wkt3D.Replace(" Z(", "(")
-        Dim pattern As String = "(\d+\.?\d*)\s+(\d+\.?\d*)\s+[\-\d\.e]+"
+        Dim pattern As String = "(\d+\.?\d*(?:[eE][+\-]?\d+)?)\s+(-?\d+\.?\d*(?:[eE][+\-]?\d+)?)\s+-?\d+\.?\d*(?:[eE][+\-]?\d+)?"
         Dim replacement As String = "$1 $2"
         wkt2D = Regex.Replace(wkt2D, pattern, replacement)
         Return wkt2D
