@@ -76,9 +76,10 @@ Public MustInherit Class C_Dok_File
         Try
             'only when file exists
             If System.IO.File.Exists(fileName) Then System.IO.File.Delete(fileName)
-            Dim fs As New System.IO.FileStream(fileName, System.IO.FileMode.Create)
-            fs.Write(FileData, 0, FileData.Length)
-            fs.Close()
+            Using fs As New System.IO.FileStream(fileName, System.IO.FileMode.Create)
+                fs.Write(FileData, 0, FileData.Length)
+                fs.Close()
+            End Using
             ret = True
         Catch ex As Exception
             Call MelriTo.C_MssgBox.ucMssgBox("Fehler: " & vbCrLf & vbCrLf & "Path: " & fileName & vbCrLf & vbCrLf & ex.Message, MelriTo.ucMssgBoxTyp.Err)
