@@ -276,7 +276,7 @@ Partial Public Class C_Gen
                             Dim vsplit As String() = Split(v, "_")
                             If vsplit.Count = 2 Then
                                 Dim inRestSpalte As Integer = CInt("0" & vsplit(1))
-                                Dim inColID As Integer = CInt("0" & Replace(vsplit(0), "col", ""))
+                                Dim inColID As Integer = CInt("0" & Replace(Replace(vsplit(0), "col", ""), "c", ""))
                                 ' Inner Feld                                          
                                 If inRestSpalte >= alAdrKat_FieldCount Then ' inner field
                                     Dim col As GeneratorColumn = Nothing
