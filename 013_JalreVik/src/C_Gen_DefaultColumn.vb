@@ -23,7 +23,7 @@ Partial Public Class C_Gen
             Case "LEIST_FOERDER" : str = "9;15;10;11;7;13"
             Case "LOSVORGABE" : str = "6;7;8;9;11;13;15;16;17;18;19;21"
             Case "REPORT_CUSTOM" : str = "4;5"
-            Case "BER_MEL", "TA_BM" : str = "2;7,5;6;33;38;14;15;20"
+            Case "BER_MEL", "TA_BM" : str = "2;7;5;6;33;38;14;15;20"
             Case "BER_MEL_VORLAGE" : str = "2"
             Case "TRANS_AUF" : str = "2;3;6"
             Case "TRANS_AUF_VORLAGE" : str = "2"
