@@ -31,7 +31,7 @@ Partial Public Class C_Gen
         If pStrWhere <> "" Then
             ' The filter ids are stored first so the full-text steps and the final SELECT can
             ' reuse them.
-            SqlCode = "SELECT HAB_KOPF.ID INTO #TT_ID FROM " & pStrFrom & " WHERE " + pStrWhere
+            SqlCode = "SELECT HAB_KOPF.ID INTO #TT_ID FROM " & IIf(pStrFrom = "", "HAB_KOPF", pStrFrom) & " WHERE " + pStrWhere
         End If
         ' Header, lot and item tables each collect their own matching header ids. A header matches
         ' if any of the three sets contains it.
@@ -230,7 +230,7 @@ Partial Public Class C_Gen
     End Function
     Shared Function getGenID(ByVal node As String, ByVal field As String) As Integer
         Dim cmbMain As New ComboBox
-        ComboTypFill("node", cmbMain)
+        ComboTypFill(node, cmbMain)
         Return getGenID(cmbMain, node, field)
     End Function
     Public Shared Function GetSQLHabVermarktung() As ArrayList
