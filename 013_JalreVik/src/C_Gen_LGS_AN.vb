@@ -621,11 +621,9 @@ Public Class C_Gen_LGS_AN
 
 
             Case 73
-                pStrFrom = C_Gen.GetFrom(pTyp, 15, pStrFrom)
                 strJoin = " LEFT JOIN USERS On USERS.ID =  ANNAHMESCHEIN.ID_USERS"
 
             Case 74
-                pStrFrom = C_Gen.GetFrom(pTyp, 15, pStrFrom)
                 strJoin = " LEFT JOIN USERS USERS_AND On USERS_AND.ID =  ANNAHMESCHEIN.ID_USERS_ANDERUNG"
 
             Case 75, 76
