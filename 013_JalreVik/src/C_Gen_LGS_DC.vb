@@ -206,12 +206,12 @@ Public Class C_Gen_LGS_DC
                 GetColumn = "USERS.KURZ"
             Case 43
                 GetColumn = "ANLIEFERBESTAETIGUNG.DATUM"
-                pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+                pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
             Case 44
                 GetColumn = "USERS_AND.KURZ"
             Case 45
                 GetColumn = "ANLIEFERBESTAETIGUNG.DATUM_ANDERUNG"
-                pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+                pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
             Case 46
                 GetColumn = "USERS_STORNO.KURZ"
             Case 47
@@ -230,7 +230,7 @@ Public Class C_Gen_LGS_DC
                 pstrFormatByRef = "dd.MM.yyyy"
             Case 59
                 GetColumn = "ANLIEFERBESTAETIGUNG.DATUM_SENDEN"
-                pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+                pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
             Case 60
                 GetColumn = "ANLIEFERBESTAETIGUNG_ACL_ORG.KURZ"
             Case 61
