@@ -282,13 +282,13 @@ Public Class C_Gen_LGS_SIN
                 lt_String = "USERS.KURZ"
             Case 43
                 lt_String = "BEREITSMELDUNG.DATUM"
-                pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+                pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
 
             Case 44
                 lt_String = "USERS_AND.KURZ"
             Case 45
                 lt_String = "BEREITSMELDUNG.DATUM_ANDERUNG"
-                pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+                pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
 
             Case 46
                 lt_String = "USERS_STORNO.KURZ"
@@ -314,7 +314,7 @@ Public Class C_Gen_LGS_SIN
                 lt_String = "dbo.GetCoordinate_X_DMS(GEO_POSITION.GEO)"
             Case 54
                 lt_String = "BEREITSMELDUNG.DATUM_SENDEN"
-                pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+                pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
 
                 'Zwitter Bemeldung und Logistik
 
