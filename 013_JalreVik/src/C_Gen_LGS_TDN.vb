@@ -849,11 +849,9 @@ Public Class C_Gen_LGS_TDN
         lstrAddFromTables = " LEFT JOIN ADR ADR_FRACHTZAHLER ON ADR_FRACHTZAHLER.ID = LIEFERSCHEIN.ID_ADR_FRACHTZAHLER "
 
       Case 73 'User
-        pStrFrom = GetFrom(pTyp, 15, pStrFrom)
         lstrAddFromTables = " LEFT JOIN USERS On USERS.ID =  LIEFERSCHEIN.ID_USERS"
 
       Case 74 'User
-        pStrFrom = GetFrom(pTyp, 15, pStrFrom)
         lstrAddFromTables = " LEFT JOIN USERS USERS_AND On USERS_AND.ID =  LIEFERSCHEIN.ID_USERS_ANDERUNG"
 
       Case 75, 76
