@@ -203,9 +203,9 @@ Public Class C_Gen_LGS_TO
             Case 41 : strColumn = "ACL.LANG"
             Case 42 : strColumn = "USERS.KURZ"
             ' Creation and change timestamps carry a time part, unlike the validity dates.
-            Case 43 : strColumn = "TRANSPORTAUFTRAG.DATUM" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+            Case 43 : strColumn = "TRANSPORTAUFTRAG.DATUM" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
             Case 44 : strColumn = "USERS_AND.KURZ"
-            Case 45 : strColumn = "TRANSPORTAUFTRAG.DATUM_ANDERUNG" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+            Case 45 : strColumn = "TRANSPORTAUFTRAG.DATUM_ANDERUNG" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
             Case 46 : strColumn = "USERS_STORNO.KURZ"
             Case 47 : strColumn = "TRANSPORTAUFTRAG.DATUM_STORNO" : pstrFormatByRef = "dd.MM.yyyy"
             Case 48 : strColumn = "ADR_LOGISTIKANSPRECHPARTNER.NUMMER"
@@ -218,7 +218,7 @@ Public Class C_Gen_LGS_TO
             Case 56 : strColumn = "ANLIEFERBESTAETIGUNG.NUMMER"
             Case 57 : strColumn = "USERS_FREIGABE.KURZ"
             Case 58 : strColumn = "TRANSPORTAUFTRAG.DATUM_FREIGABE" : pstrFormatByRef = "dd.MM.yyyy"
-            Case 59 : strColumn = "TRANSPORTAUFTRAG.DATUM_SENDEN" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+            Case 59 : strColumn = "TRANSPORTAUFTRAG.DATUM_SENDEN" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
             ' Y is read before X; slots 60 and 62 hold Y and slots 61 and 63 hold X, all from the
             ' same GEO_POSITION join.
             Case 60 : strColumn = "dbo.GetCoordinate_Y(GEO_POSITION.GEO)" : pstrFormatByRef = "0f"
@@ -272,21 +272,21 @@ Public Class C_Gen_LGS_TO
             ' MAX is required because the join for id 99 returns one row per portal transport
             ' order. The FHPn date is set only on the row with status n, so MAX picks it out of
             ' the NULLs.
-            Case 151 : strColumn = "FHP10.Status_Date" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss" : pstrAgregateByRef = "MAX"
-            Case 152 : strColumn = "FHP20.Status_Date" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss" : pstrAgregateByRef = "MAX"
-            Case 153 : strColumn = "FHP30.Status_Date" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss" : pstrAgregateByRef = "MAX"
-            Case 154 : strColumn = "FHP40.Status_Date" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss" : pstrAgregateByRef = "MAX"
-            Case 155 : strColumn = "FHP50.Status_Date" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss" : pstrAgregateByRef = "MAX"
-            Case 156 : strColumn = "FHP60.Status_Date" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss" : pstrAgregateByRef = "MAX"
-            Case 157 : strColumn = "FHP70.Status_Date" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss" : pstrAgregateByRef = "MAX"
-            Case 158 : strColumn = "FHP80.Status_Date" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss" : pstrAgregateByRef = "MAX"
-            Case 159 : strColumn = "FHP90.Status_Date" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss" : pstrAgregateByRef = "MAX"
-            Case 160 : strColumn = "FHP100.Status_Date" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss" : pstrAgregateByRef = "MAX"
-            Case 161 : strColumn = "FHP110.Status_Date" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss" : pstrAgregateByRef = "MAX"
-            Case 162 : strColumn = "FHP120.Status_Date" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss" : pstrAgregateByRef = "MAX"
-            Case 163 : strColumn = "FHP130.Status_Date" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss" : pstrAgregateByRef = "MAX"
-            Case 164 : strColumn = "FHP140.Status_Date" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss" : pstrAgregateByRef = "MAX"
-            Case 165 : strColumn = "FHP150.Status_Date" : pstrFormatByRef = "dd.MM.yyyy hh:mi:ss" : pstrAgregateByRef = "MAX"
+            Case 151 : strColumn = "FHP10.Status_Date" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss" : pstrAgregateByRef = "MAX"
+            Case 152 : strColumn = "FHP20.Status_Date" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss" : pstrAgregateByRef = "MAX"
+            Case 153 : strColumn = "FHP30.Status_Date" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss" : pstrAgregateByRef = "MAX"
+            Case 154 : strColumn = "FHP40.Status_Date" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss" : pstrAgregateByRef = "MAX"
+            Case 155 : strColumn = "FHP50.Status_Date" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss" : pstrAgregateByRef = "MAX"
+            Case 156 : strColumn = "FHP60.Status_Date" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss" : pstrAgregateByRef = "MAX"
+            Case 157 : strColumn = "FHP70.Status_Date" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss" : pstrAgregateByRef = "MAX"
+            Case 158 : strColumn = "FHP80.Status_Date" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss" : pstrAgregateByRef = "MAX"
+            Case 159 : strColumn = "FHP90.Status_Date" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss" : pstrAgregateByRef = "MAX"
+            Case 160 : strColumn = "FHP100.Status_Date" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss" : pstrAgregateByRef = "MAX"
+            Case 161 : strColumn = "FHP110.Status_Date" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss" : pstrAgregateByRef = "MAX"
+            Case 162 : strColumn = "FHP120.Status_Date" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss" : pstrAgregateByRef = "MAX"
+            Case 163 : strColumn = "FHP130.Status_Date" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss" : pstrAgregateByRef = "MAX"
+            Case 164 : strColumn = "FHP140.Status_Date" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss" : pstrAgregateByRef = "MAX"
+            Case 165 : strColumn = "FHP150.Status_Date" : pstrFormatByRef = "dd.MM.yyyy HH:mm:ss" : pstrAgregateByRef = "MAX"
 
         End Select
         Return strColumn
