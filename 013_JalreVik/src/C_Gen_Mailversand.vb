@@ -30,8 +30,8 @@ Public Class C_Gen_Mailversand
         C_Gen.Addlv(pArrComboByRef, 17, dicOt.Item("1134"), c, False) '1134	BCC 
         C_Gen.Addlv(pArrComboByRef, 18, dicOt.Item("1135"), c, False) 'Betreff
         C_Gen.Addlv(pArrComboByRef, 19, dicOt.Item("3395"), c, False) 'Inhalt Text
-        C_Gen.Addlv(pArrComboByRef, 21, dicOt.Item("3392"), c, False) 'Ist Email
-        C_Gen.Addlv(pArrComboByRef, 22, dicOt.Item("3393"), c, False) ' Bemerkung Intern
+        C_Gen.Addlv(pArrComboByRef, 20, dicOt.Item("3392"), c, False) 'Ist Email
+        C_Gen.Addlv(pArrComboByRef, 21, dicOt.Item("3393"), c, False) ' Bemerkung Intern
 
     End Sub
 
