@@ -588,13 +588,13 @@ Public Class C_Gen_PlanFMP
                 pColumn = "FMP_PLAN_KAEFER.AUFWAND_IST"
                 pstrFormatByRef = "0.00"
 
-            Case 307 '"FMP_KOPF_WERKZEUG.BEMERKUNG"
+            Case 307 '"FMP_PLAN_KAEFER.BEMERKUNG"
 
-                pColumn = "FMP_KOPF_WERKZEUG.BEMERKUNG"
+                pColumn = "FMP_PLAN_KAEFER.BEMERKUNG"
 
-            Case 308 '"FMP_KOPF_WERKZEUG.NOTIZ"
+            Case 308 '"FMP_PLAN_KAEFER.NOTIZ"
 
-                pColumn = "FMP_KOPF_WERKZEUG.NOTIZ"
+                pColumn = "FMP_PLAN_KAEFER.NOTIZ"
 
             Case 309 '"T_FMP_BEFALLSKATEGORIE.KURZ"
 
@@ -1335,10 +1335,10 @@ Public Class C_Gen_PlanFMP
                 ' Derived table T totals MASSE_SOLL, FLAECHE_SOLL_FBW and AUFWAND_SOLL per
                 ' ID_FMP_KOPF in each of the five measure tables and stacks the results with UNION
                 ' ALL. For example, two timber-harvest rows with MASSE_SOLL 10 and 5 give one T
-                ' row with 15. A header that has rows in two measure tables gets two T rows, one
-                ' per table, because nothing sums across tables afterwards.
+                ' row with 15. The outer select then sums across tables, so a header that has rows
+                ' in two measure tables still gets one T row.
                 pJoin = " " & vbCrLf &
-                    vbTab & "            LEFT JOIN (select ID_FMP_KOPF, MASSE_SOLL, FLAECHE_SOLL_FBW, AUFWAND_SOLL from (" & vbCrLf &
+                    vbTab & "            LEFT JOIN (select ID_FMP_KOPF, SUM(MASSE_SOLL) MASSE_SOLL, SUM(FLAECHE_SOLL_FBW) FLAECHE_SOLL_FBW, SUM(AUFWAND_SOLL) AUFWAND_SOLL from (" & vbCrLf &
                     vbTab & vbTab & vbTab & vbTab & "SELECT ID_FMP_KOPF, SUM(MASSE_SOLL) MASSE_SOLL,SUM( FLAECHE_SOLL_FBW) FLAECHE_SOLL_FBW, SUM(AUFWAND_SOLL) AUFWAND_SOLL FROM FMP_PLAN_HOLZEINSCHLAG GROUP BY ID_FMP_KOPF" & vbCrLf &
                     vbTab & vbTab & vbTab & vbTab & "union all" & vbCrLf &
                     vbTab & vbTab & vbTab & vbTab & "SELECT ID_FMP_KOPF, SUM(MASSE_SOLL) MASSE_SOLL,SUM( FLAECHE_SOLL_FBW) FLAECHE_SOLL_FBW, SUM(AUFWAND_SOLL) AUFWAND_SOLL FROM FMP_PLAN_KAEFER GROUP BY ID_FMP_KOPF" & vbCrLf &
@@ -1348,7 +1348,7 @@ Public Class C_Gen_PlanFMP
                     vbTab & vbTab & vbTab & vbTab & "SELECT ID_FMP_KOPF, SUM(MASSE_SOLL) MASSE_SOLL,SUM( FLAECHE_SOLL_FBW) FLAECHE_SOLL_FBW, SUM(AUFWAND_SOLL) AUFWAND_SOLL FROM FMP_PLAN_PFLEGE GROUP BY ID_FMP_KOPF" & vbCrLf &
                     vbTab & vbTab & vbTab & vbTab & "union all" & vbCrLf &
                     vbTab & vbTab & vbTab & vbTab & "SELECT ID_FMP_KOPF, SUM(MASSE_SOLL) MASSE_SOLL,SUM( FLAECHE_SOLL_FBW) FLAECHE_SOLL_FBW, SUM(AUFWAND_SOLL) AUFWAND_SOLL FROM FMP_PLAN_SONSTIGE GROUP BY ID_FMP_KOPF" & vbTab & vbTab & vbTab & vbCrLf &
-                    vbTab & vbTab & vbTab & "    ) M" & vbCrLf &
+                    vbTab & vbTab & vbTab & "    ) M GROUP BY ID_FMP_KOPF" & vbCrLf &
                     vbTab & vbTab & "        ) T ON T.ID_FMP_KOPF = FMP_KOPF.ID "
         End Select
 
