@@ -508,7 +508,7 @@ Public Class C_Gen_VERTRAG
             ' this join. This is an INNER JOIN, so once any of these columns or a T_RELTABLE
             ' column is chosen, contracts without a VERTRAG_KOPF_FREE row drop out of the
             ' whole report, not only out of these columns.
-            Case 3, 30, 31, 32, 33, 34, 35, 36, 37, 38, 60, 61 : join = " INNER JOIN VERTRAG_KOPF_FREE" _
+            Case 3, 30, 31, 32, 33, 34, 35, 36, 37, 38 : join = " INNER JOIN VERTRAG_KOPF_FREE" _
                 & " ON VERTRAG_KOPF_FREE.ID_VERTRAG_KOPF = VERTRAG_KOPF.ID"
 
             Case 4, 5 : join = " LEFT JOIN ACL ON ACL.ID = VERTRAG_KOPF.ID_ACL "
