@@ -105,6 +105,12 @@ Public Class C_Sel
                         Case "date"
                             ' An empty value leaves the operator with no operand.
                             If addValue = "" Then
+                            ElseIf OperatorCode(intOperator) = "IN" Then
+                                Dim strDates As String() = Split(addValue, ",")
+                                For intDate As Int32 = 0 To UBound(strDates)
+                                    strDates(intDate) = String.Format("CONVERT(datetime, '{0}', 104)", Replace(Trim(strDates(intDate)), "'", "''"))
+                                Next
+                                addValue = "(" & Join(strDates, ",") & ")"
                             ElseIf IsNumeric(addValue) And (Not IsDate(addValue)) Then
                                 ' A plain number on a date field is read as an offset in days from
                                 ' today. For example, "7" becomes CONVERT(datetime, '<today>',
