@@ -35,7 +35,7 @@ Public Class C_Selection
                 MainFrom = GetFrom(TypGen(NodeTag))
                 ' The second GetFrom call receives the first FROM and extends it.
                 MainFrom = GetFrom(TypGen(NodeTag), 14, MainFrom)
-                MainWhere = " FMP_KOPF.DATUM_GELOESCHT IS NULL AND " & Mid$(ACL("FMP_KOPF", At.ID_ACL), 6)
+                MainWhere = " FMP_KOPF.DATUM_GELOESCHT IS NULL" & ACL("FMP_KOPF", At.ID_ACL)
                 sSQLWhere = ""
                 ' Mid from position 5 drops the "FMP_" prefix, so "FMP_PFLEGE" gives "PFLEGE".
                 Select Case Mid(NodeTag, 5)
@@ -337,7 +337,8 @@ Public Class C_Selection
         ACL = ""
         Select Case table
             Case "LOS_VORGABE"
-                ACL = " AND (" & Mid$(ACL_ORG(table, ID_ACL), 6) & " OR LOS_VORGABE.ID_ACL_ORG IS NULL)"
+                ACL = ACL_ORG(table, ID_ACL)
+                If ACL <> "" Then ACL = " AND (" & Mid$(ACL, 6) & " OR LOS_VORGABE.ID_ACL_ORG IS NULL)"
             Case "VERTRAG_KOPF"
                 tmpTab = Data.Table("SELECT ID_ACL_0, ID_ACL_1, ID_ACL_2, ID_ACL_3, ID_ACL_4 FROM ACL WHERE ID = " & ID_ACL)
                 If tmpTab.Rows.Count <> 0 Then
