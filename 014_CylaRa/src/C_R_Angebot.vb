@@ -38,9 +38,9 @@ Public Class C_R_Angebot
             ' example, "105;103|1|2" gives columns 105 and 103, grouping on and 2 levels.
             ReDim Preserve strTemp(2)
             strConfigWaren = strTemp(0)
-            bolConfigGrouping = strTemp(1).ToString = "1"
+            bolConfigGrouping = strTemp(1) = "1"
             ' The "0" prefix turns an empty level count into 0; "2" becomes "02", i.e. 2.
-            strConfigLevels = CInt("0" & strTemp(2).ToString)
+            strConfigLevels = CInt("0" & strTemp(2))
         End If
 
         dt = Nothing
@@ -101,7 +101,7 @@ Public Class C_R_Angebot
         dt = GenWarenDt(NodeTag, "", "ANGEBOT_KOPF.ID = " & ID_ANGEBOT_Kopf, strHeaders, bolConfigGrouping, strConfigLevels)
 
         ' Drops the grand total row (level -1) that GenWarenDt appends last.
-        dt.Rows(dt.Rows.Count - 1).Delete()
+        If dt.Rows.Count > 0 Then dt.Rows(dt.Rows.Count - 1).Delete()
 
         For Me_Count As Int32 = 0 To dt.Rows.Count - 1 Step 1
             ' Count - 1 is LEVELOFGROUP. On subtotal rows the fourth-to-last data column is
