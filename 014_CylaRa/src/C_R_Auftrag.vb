@@ -15,7 +15,7 @@ Public Class C_R_Auftrag
         Dim strComb As String
         Dim Steuerart As Integer
         Dim dt As DataTable = WfpDAL.C_Data.Table("SELECT CONFIG_WAREN FROM AUFTRAG_KOPF_WAREN WHERE ID  = " & opkoet)
-        If IsDBNull(dt.Rows(0).Item(0)) Then
+        If dt.Rows.Count = 0 OrElse IsDBNull(dt.Rows(0).Item(0)) Then
             ' Without a saved configuration, the default columns are used with no tax and tax type
             ' 0.
             strComb = "105;103"
@@ -27,10 +27,10 @@ Public Class C_R_Auftrag
             ' are dropped.
             ReDim Preserve astrComb(2)
             strComb = astrComb(0)
-            Tax = astrComb(1).ToString = "1"
+            Tax = astrComb(1) = "1"
             ' The "0" prefix lets an empty tax type convert to 0, e.g. "" becomes "0" and "2"
             ' becomes "02", which is 2.
-            Steuerart = "0" & astrComb(2).ToString()
+            Steuerart = "0" & astrComb(2)
         End If
         dt = Nothing
         Dim xrtages() As XRTableRow = New XRTableRow() {
@@ -78,7 +78,7 @@ Public Class C_R_Auftrag
                 Cap = WfpLoc.C_Loc.LoadColString(0, "1822", "")("1822")
             Else
                 For j = 0 To OriginalRelTabSave.Items.Count - 1
-                    If aColsName(i).ToString = OriginalRelTabSave.Items(j).id.ToString Then
+                    If aColsIndex(i).ToString = OriginalRelTabSave.Items(j).id.ToString Then
                         Cap = OriginalRelTabSave.Items(j).Name
                         Exit For
                     End If
