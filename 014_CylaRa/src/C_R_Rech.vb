@@ -333,8 +333,8 @@ Public Class C_R_Rech
             With rt
                 Dim bolBlock As FontStyle
                 Dim iSub As Integer
-                ' Stops one short: the last row of rt produces no table row.
-                For i As Integer = 0 To .Rows.Count - 2
+                ' Every row of rt produces a table row.
+                For i As Integer = 0 To .Rows.Count - 1
 
                     If istVermittlung Then
                         If rdt.Select("ID = " & .Rows(i).Item("ID")).Length > 0 Then
@@ -464,9 +464,9 @@ Public Class C_R_Rech
             aryConfig = Split(rdt.Rows(0).Item(0), "|")
             ReDim Preserve aryConfig(2)
             hideString = (aryConfig(0))
-            showRef = aryConfig(1).ToString = "1"
+            showRef = aryConfig(1) = "1"
             ' Prefixing "0" turns an empty group count into 0.
-            intMwst2 = CInt("0" & aryConfig(2).ToString)
+            intMwst2 = CInt("0" & aryConfig(2))
         End If
         rdt = Nothing
         ReDim arrRows(0)
