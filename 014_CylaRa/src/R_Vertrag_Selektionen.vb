@@ -182,6 +182,7 @@ Partial Public Class R_Vertrag_Selektionen
             Dim ZustextRTF1 As New DevExpress.XtraRichEdit.RichEditControl
             FillZustexfRTF(id, ZustextRTF1, ob_ZustextRTF1, True)
             Me.xrtZustext1.Rtf = ZustextRTF1.Document.GetRtfText(ZustextRTF1.Document.Range)
+            ZustextRTF1.Dispose()
         End If
 
         Dim ob_ZustextRTF2 As Byte() = C_Data.VarBinaryValue("SELECT VERTRAG_KOPF.ZUS_TEXT_RTF2 AS ZUSTEXT_RTF " &
@@ -193,6 +194,7 @@ Partial Public Class R_Vertrag_Selektionen
             Dim ZustextRTF2 As New DevExpress.XtraRichEdit.RichEditControl
             FillZustexfRTF(id, ZustextRTF2, ob_ZustextRTF2, True)
             Me.xrtZustext2.Rtf = ZustextRTF2.Document.GetRtfText(ZustextRTF2.Document.Range)
+            ZustextRTF2.Dispose()
         End If
 
     End Sub
