@@ -219,12 +219,12 @@ Friend Class C_Data
         ' values up to 99999999.99.
         Return New SqlClient.SqlParameter(nameOfPar, SqlDbType.Decimal, _
           Precision, ParameterDirection.Input, True, CType(Precision, Byte), _
-          CType(Scale, Byte), nameOfPar, DataRowVersion.Current, value)
+          CType(Scale, Byte), nameOfPar, DataRowVersion.Current, If(value.HasValue, CObj(value.Value), DBNull.Value))
     End Function
 
     Public Shared Function ParBindDate(ByVal nameOfPar As String, ByVal value As Date?) As SqlClient.SqlParameter
         Return New SqlClient.SqlParameter(nameOfPar, SqlDbType.Date, 0, ParameterDirection.Input, _
-            True, CType(0, Byte), CType(0, Byte), nameOfPar, DataRowVersion.Current, value)
+            True, CType(0, Byte), CType(0, Byte), nameOfPar, DataRowVersion.Current, If(value.HasValue, CObj(value.Value), DBNull.Value))
     End Function
 
     Public Shared Function ParBindDateTime(ByVal nameOfPar As String, ByVal value As Date?) As SqlClient.SqlParameter
