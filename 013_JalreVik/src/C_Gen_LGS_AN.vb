@@ -260,7 +260,7 @@ Public Class C_Gen_LGS_AN
 
             Case 24
                 GetColumn = "ANNAHMESCHEIN.DATUM_SENDEN"
-                pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+                pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
 
             Case 26
                 GetColumn = "ANNAHMESCHEIN_DETAIL.ORDNUNG"
@@ -287,10 +287,10 @@ Public Class C_Gen_LGS_AN
 
             Case 35
                 GetColumn = "ANNAHMESCHEIN_DETAIL.DATUM"
-                pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+                pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
             Case 36
                 GetColumn = "ANNAHMESCHEIN_DETAIL.DATUM_ANDERUNG"
-                pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+                pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
             Case 37
                 GetColumn = "DETAIL_USERS.KURZ"
 
@@ -389,10 +389,10 @@ Public Class C_Gen_LGS_AN
 
             Case 71
                 GetColumn = "ANNAHMESCHEIN.DATUM"
-                pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+                pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
             Case 72
                 GetColumn = "ANNAHMESCHEIN.DATUM_ANDERUNG"
-                pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+                pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
 
             Case 73
                 GetColumn = "USERS.KURZ"

@@ -300,7 +300,7 @@ Public Class C_Gen_LGS_TDN
 
       Case 24 'Datum Senden
         lstrCol = "LIEFERSCHEIN.DATUM_SENDEN"
-        pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+        pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
 
       Case 25 'Hab-Nummer
         lstrCol = "XML_HDS.HAB_NAME"
@@ -336,11 +336,11 @@ Public Class C_Gen_LGS_TDN
 
       Case 35 'Datum
         lstrCol = "LIEFERSCHEIN_DETAIL.DATUM"
-        pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+        pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
 
       Case 36 'Datum-Änderung
         lstrCol = "LIEFERSCHEIN_DETAIL.DATUM_ANDERUNG"
-        pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+        pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
 
       Case 37 'USER_Detail
         lstrCol = "DETAIL_USERS.KURZ"
@@ -449,11 +449,11 @@ Public Class C_Gen_LGS_TDN
 
       Case 71 'Datum
         lstrCol = "LIEFERSCHEIN.DATUM"
-        pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+        pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
 
       Case 72 'Datum-Änderung
         lstrCol = "LIEFERSCHEIN.DATUM_ANDERUNG"
-        pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+        pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
 
       Case 73 'Usersame
         lstrCol = "USERS.KURZ"
@@ -669,7 +669,7 @@ Public Class C_Gen_LGS_TDN
 
       Case 240 'Datum Freigabe
         lstrCol = "LIEFERSCHEIN.DATUM_FREIGABE"
-        pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+        pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
 
       Case 241 'User-Freigabe 
         lstrCol = "USERS_FREIGABE.KURZ"

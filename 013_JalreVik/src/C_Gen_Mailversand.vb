@@ -53,7 +53,7 @@ Public Class C_Gen_Mailversand
             Case 5
                 ' Datum der Mailversands 
                 s = "MAILVERSAND.DATUM"
-                pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+                pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
             Case 6
                 s = "USERS.KURZ" 'User 
             Case 10
@@ -61,10 +61,10 @@ Public Class C_Gen_Mailversand
             Case 11
                 ' Datum Senden Start 
                 s = "MAILVERSAND.DATUM_SENDEN_START"
-                pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+                pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
             Case 12
                 s = "MAILVERSAND.DATUM_FEHLER"
-                pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+                pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
             Case 13
                 ' Fehler
                 s = "MAILVERSAND.FEHLER" 'Fehler
@@ -72,7 +72,7 @@ Public Class C_Gen_Mailversand
                 ' Datum Versand erfolgreich
 
                 s = "MAILVERSAND.DATUM_ERFOLGREICH_VERSANDT"
-                pstrFormatByRef = "dd.MM.yyyy hh:mi:ss"
+                pstrFormatByRef = "dd.MM.yyyy HH:mm:ss"
             Case 15 ' "An"
                 s = "MAILVERSAND.AN" 'An
             Case 16
