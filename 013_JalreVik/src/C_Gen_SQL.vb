@@ -71,7 +71,7 @@ Partial Public Class C_Gen
 
 		StrRet = ""
 		If pStrWhere <> "" Then
-			StrRet = "Select ADR.ID INTO #TT_ID FROM " + pStrFrom + " WHERE " + pStrWhere + _
+			StrRet = "Select ADR.ID INTO #TT_ID FROM " + IIf(pStrFrom = "", "ADR", pStrFrom) + " WHERE " + pStrWhere + _
 							 "   GROUP BY ADR.ID "
 		End If
 
@@ -139,7 +139,7 @@ Partial Public Class C_Gen
 		End If
 		pFullText = Replace(pFullText, "'", "''")
 		If pStrWhere <> "" Then
-			StrRet = "SELECT WARENKATALOG.ID INTO #TT_ID FROM " + pStrFrom + " WHERE " + pStrWhere + " GROUP BY WARENKATALOG.ID "
+			StrRet = "SELECT WARENKATALOG.ID INTO #TT_ID FROM " + IIf(pStrFrom = "", "WARENKATALOG", pStrFrom) + " WHERE " + pStrWhere + " GROUP BY WARENKATALOG.ID "
 		End If
 
 		If pFullText <> "" Then
@@ -206,7 +206,7 @@ Partial Public Class C_Gen
 		End If
 		pFullText = Replace(pFullText, "'", "''")
 		If pStrWhere <> "" Then
-			tmpSql = "SELECT WPV_KOPF.ID INTO #TT_ID FROM " + pStrFrom + " WHERE " + pStrWhere
+			tmpSql = "SELECT WPV_KOPF.ID INTO #TT_ID FROM " + IIf(pStrFrom = "", "WPV_KOPF", pStrFrom) + " WHERE " + pStrWhere
 		End If
 
 		If pFullText <> "" Then
