@@ -112,7 +112,7 @@ Partial Public Class FrmMain
     ''' whose IBAN fails the length check are logged but still written.
     ''' </summary>
     Private Sub ExportBeitragSEPA_ALT(strSEPAPathFile As String)
-        Dim dblBetragAufBuchung As Decimal
+        Dim decBetragAufBuchung As Decimal
         Dim intBuchcount As Integer
         Dim intZaehler As Integer = 0
         Dim strIBAN As String = ""
@@ -126,14 +126,14 @@ Partial Public Class FrmMain
         Dim strGlaeubigerId As String = ""
         Dim strMandantNameKtoInhaber As String = ""
         Dim strGWZusatzInfo As String = ""
-        Dim dblGesamtsumme As Decimal
+        Dim decGesamtsumme As Decimal
         Dim boolPaymentError As Boolean = False
         ' This is read as Object and compared with True through late binding.
         Dim blnCZusammenfassen As Object = GetSetting("SEPA_GEBUEHREN_ZUSAMMENFASSEN", "NUMBER")
 
         Dim lngPaymentErrorCount As Long = 0
 
-        dblBetragAufBuchung = 0
+        decBetragAufBuchung = 0
         intBuchcount = 0
 
         intZaehler = 0
@@ -147,7 +147,7 @@ Partial Public Class FrmMain
         strFileZeile = ""
         strFileZeile4 = ""
         strFileZeileEnd = ""
-        dblGesamtsumme = 0
+        decGesamtsumme = 0
         intBuchcount = 0
         Dim strBuchungsnummer As String = ""
 
@@ -174,8 +174,8 @@ Partial Public Class FrmMain
 
         For Zeile = 0 To arIdsToWrite.Count - 1
 
-            dblBetragAufBuchung = gvJournal.GetDataRow(arIdsToWrite(Zeile))("ZAHLBETRAG")
-            dblGesamtsumme = dblGesamtsumme + dblBetragAufBuchung
+            decBetragAufBuchung = gvJournal.GetDataRow(arIdsToWrite(Zeile))("ZAHLBETRAG")
+            decGesamtsumme = decGesamtsumme + decBetragAufBuchung
             If Zeile = 0 OrElse Not (blnCZusammenfassen = True) OrElse gvJournal.GetDataRow(arIdsToWrite(Zeile))("NUMMER").ToString <> gvJournal.GetDataRow(arIdsToWrite(Zeile - 1))("NUMMER").ToString Then intBuchcount = intBuchcount + 1
 
             ' The first row's NUMMER is kept, and each later row overwrites strMandantNr, so it
@@ -218,7 +218,7 @@ Partial Public Class FrmMain
         Next
 
         If boolPaymentError Then
-            WriteLog("Es sind " & lngPaymentErrorCount & " Fehler von gesamt " & intBuchcount & " Buchungen aufgetreten. Kontrollsumme: EUR " & dblGesamtsumme)
+            WriteLog("Es sind " & lngPaymentErrorCount & " Fehler von gesamt " & intBuchcount & " Buchungen aufgetreten. Kontrollsumme: EUR " & decGesamtsumme)
         End If
 
 
@@ -237,7 +237,7 @@ Partial Public Class FrmMain
         strFileZeile1 = strFileZeile1 & "         <NbOfTxs>" & intBuchcount & "</NbOfTxs>" & vbCrLf
         ' The amount is converted with the current culture, so a decimal comma becomes the point
         ' XML expects. For example, 1234,5 becomes "1234.5".
-        strFileZeile1 = strFileZeile1 & "         <CtrlSum>" & Replace(dblGesamtsumme, ",", ".") & "</CtrlSum>" & vbCrLf
+        strFileZeile1 = strFileZeile1 & "         <CtrlSum>" & Replace(decGesamtsumme, ",", ".") & "</CtrlSum>" & vbCrLf
         strFileZeile1 = strFileZeile1 & "         <InitgPty>" & vbCrLf
         strFileZeile1 = strFileZeile1 & "               <Nm>" & XmlText(strMandantName) & "</Nm>" & vbCrLf
         strFileZeile1 = strFileZeile1 & "         </InitgPty>" & vbCrLf
@@ -248,7 +248,7 @@ Partial Public Class FrmMain
         strFileZeile1 = strFileZeile1 & "         <PmtMtd>DD</PmtMtd>" & vbCrLf
         strFileZeile1 = strFileZeile1 & "         <BtchBookg>true</BtchBookg>" & vbCrLf
         strFileZeile1 = strFileZeile1 & "         <NbOfTxs>" & intBuchcount & "</NbOfTxs>" & vbCrLf
-        strFileZeile1 = strFileZeile1 & "         <CtrlSum>" & Replace(dblGesamtsumme, ",", ".") & "</CtrlSum>" & vbCrLf
+        strFileZeile1 = strFileZeile1 & "         <CtrlSum>" & Replace(decGesamtsumme, ",", ".") & "</CtrlSum>" & vbCrLf
         strFileZeile1 = strFileZeile1 & "         <PmtTpInf>" & vbCrLf
         strFileZeile1 = strFileZeile1 & "             <SvcLvl>" & vbCrLf
         strFileZeile1 = strFileZeile1 & "                 <Cd>SEPA</Cd>" & vbCrLf
@@ -278,7 +278,7 @@ Partial Public Class FrmMain
 
         'Datei zu laufen
         For Zeile = 0 To arIdsToWrite.Count - 1
-            dblBetragAufBuchung = gvJournal.GetDataRow(arIdsToWrite(Zeile))("ZAHLBETRAG")
+            decBetragAufBuchung = gvJournal.GetDataRow(arIdsToWrite(Zeile))("ZAHLBETRAG")
 
             ' Purpose text priority: the text box, then "Beiträge" when merging is on, otherwise
             ' the row's BEMERKUNG.
@@ -316,7 +316,7 @@ Partial Public Class FrmMain
                         'If falls ein Benutzer 2 buchungen hat muss als Verwendungszweck 2 geschrieben werden
                         If gvJournal.GetDataRow(arIdsToWrite(Zeile))("NUMMER").ToString = gvJournal.GetDataRow(arIdsToWrite(Zeile + 1))("NUMMER").ToString Then
                             Zeile = Zeile + 1
-                            dblBetragAufBuchung = dblBetragAufBuchung + gvJournal.GetDataRow(arIdsToWrite(Zeile))("ZAHLBETRAG")
+                            decBetragAufBuchung = decBetragAufBuchung + gvJournal.GetDataRow(arIdsToWrite(Zeile))("ZAHLBETRAG")
                         Else
                             blnZ = False
                         End If
@@ -331,7 +331,7 @@ Partial Public Class FrmMain
             ' EndToEndId and MndtId both use NUMMER, cut to 35 characters.
             strFileZeile = strFileZeile & "                                <EndToEndId>" & XmlText(Strings.Left(gvJournal.GetDataRow(arIdsToWrite(Zeile))("NUMMER").ToString, 35)) & "</EndToEndId>" & vbCrLf
             strFileZeile = strFileZeile & "                            </PmtId>" & vbCrLf
-            strFileZeile = strFileZeile & "                            <InstdAmt Ccy=""EUR"">" & Replace(dblBetragAufBuchung, ",", ".") & "</InstdAmt>" & vbCrLf
+            strFileZeile = strFileZeile & "                            <InstdAmt Ccy=""EUR"">" & Replace(decBetragAufBuchung, ",", ".") & "</InstdAmt>" & vbCrLf
             strFileZeile = strFileZeile & "                            <DrctDbtTx>" & vbCrLf
             strFileZeile = strFileZeile & "                                <MndtRltdInf>" & vbCrLf
             strFileZeile = strFileZeile & "                                    <MndtId>" & XmlText(Strings.Left(gvJournal.GetDataRow(arIdsToWrite(Zeile))("NUMMER").ToString, 35)) & "</MndtId>" & vbCrLf
