@@ -357,11 +357,11 @@ namespace CalbeTra
 
         #region Validierung
         /// <summary>
-        /// The error list is not cleared first, so errors from an earlier call stay and IsValid
-        /// remains false.
+        /// The error list is cleared first, so each call reports only the errors it finds.
         /// </summary>
         public override bool ValidData()
         {
+            this.CleaErrors();
 
             // Gültige E-Mail-Adresse
             if (Strings.Len(this.MailTo) == 0)

@@ -28,6 +28,11 @@ Public Class MailCheckingTests
         Assert.False(data.ValidData())
         Assert.Equal("MailAddressCc ist ungültig. [kasse@fbg]" & Environment.NewLine &
                      "Anhangdatei wurde nicht gefunden. [" & file & ".fehlt]", data.ErrorMessage)
+
+        ' Once the caller mends both, the next check passes.
+        data.MailCC = "kasse@fbg-example.de"
+        data.MailAttachment.Remove(file & ".fehlt")
+        Assert.True(data.ValidData(), data.ErrorMessage)
         IO.File.Delete(file)
     End Sub
 
