@@ -117,13 +117,15 @@ Public Class C_Rep
         C_RepSharedData.ID_USER = If(pIDUser > 0, pIDUser, C_RepSharedData.ID_USER)
         C_RepSharedData.ID_ACL = If(pIDAcl > 0, pIDAcl, C_RepSharedData.ID_ACL)
 
-        Dim retrep As DevExpress.XtraReports.UI.XtraReport = GetReportByTemplate(pPathReportTemplate, pID)
-
-        ' An ID is only restored if it was positive before. Example: session user 7 and pIDUser 12
-        ' build with 12, then 7 is restored. If the session user was 0, 12 stays in place
-        ' afterwards. If report construction throws, these lines are not reached.
-        C_RepSharedData.ID_USER = If(cID_USER > 0, cID_USER, C_RepSharedData.ID_USER)
-        C_RepSharedData.ID_ACL = If(cID_ACL > 0, cID_ACL, C_RepSharedData.ID_ACL)
+        Dim retrep As DevExpress.XtraReports.UI.XtraReport
+        ' The session's IDs are restored in every case. Example: session user 7 and pIDUser 12
+        ' build with 12, then 7 is restored, also when the session user was 0 or construction throws.
+        Try
+            retrep = GetReportByTemplate(pPathReportTemplate, pID)
+        Finally
+            C_RepSharedData.ID_USER = cID_USER
+            C_RepSharedData.ID_ACL = cID_ACL
+        End Try
 
         Return retrep
 
