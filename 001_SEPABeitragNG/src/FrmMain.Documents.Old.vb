@@ -179,6 +179,7 @@ Partial Public Class FrmMain
 
     Private Sub ExportPDF()
         Dim strPathReports As String = ""
+        If gvBMD.GetSelectedRows().Length = 0 Then Exit Sub
         Dim strSepaMonat As String = gvBMD.GetRowCellValue(gvBMD.GetSelectedRows(0), "NUMMER")
         Dim strSepaJahr As String = deMonthYear.DateTime.Year
         Dim strSepaPdfDocDir As String = "" 'Falls PDF Dokumente erzeugt werden
